@@ -1,0 +1,20 @@
+Public Class clsYpopsifiosRepeatedKlirosi
+    Inherits clsYpopsifiosRepeated
+
+    Private _Klirothike As Boolean = False
+    Public Property Klirothike As Int64
+        Get
+            ' True reads back as -1, False as 0.
+            Return CLng(Me._Klirothike)
+        End Get
+        Set(value As Int64)
+            If CLng(Me._Klirothike) <> value Then
+                ' Any nonzero value sets the flag true; setting 1 still raises the event.
+                Me._Klirothike = CBool(value)
+                Me.OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Klirothike"))
+            End If
+        End Set
+    End Property
+
+
+End Class
