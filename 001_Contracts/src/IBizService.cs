@@ -18,6 +18,6 @@ namespace Contracts
         /// <summary>
         /// An ordinary method, not a property accessor.
         /// </summary>
-        bool get_CanReadProperty(string propertyName);
+        bool CanReadProperty(string propertyName);
     }
 }

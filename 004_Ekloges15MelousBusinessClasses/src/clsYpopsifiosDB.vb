@@ -222,7 +222,7 @@ Public Class clsYpopsifiosDB
                                             End Try
                                         End With
                                     End Using
-                                Case clsYpopsifios.StatusEnum.Modified
+                                Case clsYpopsifios.StatusEnum.Edited
                                     sSQL = "UPDATE ΥΠΟΨΗΦΙΟΙ_ΠΡΩΤΗΣ SET ΑΡΙΘΜΟΣ_ΥΠΟΨΗΦΙΟΥ=?, ΕΠΩΝΥΜΟ=?, ΟΝΟΜΑ=?, ΤΜΗΜΑ=?  WHERE ID=?"
                                     Using dbCommand As OleDb.OleDbCommand = dbConnection.CreateCommand()
                                         With dbCommand

@@ -1,6 +1,16 @@
 Public Class clsYpopsifiosRepeatedKlirosi
     Inherits clsYpopsifiosRepeated
 
+    ''' <summary>
+    ''' ΠΡΟΕΛΕΥΣΗ of a member in the minutes after the draw: carried over from the first-round
+    ''' minutes, taken from the runoff result, or drawn.
+    ''' </summary>
+    Public Enum ProeleysiEnum
+        CATEGORY_MONIMOS = 1
+        CATEGORY_APPOINTED = 2
+        CATEGORY_YPOPSIFIWTEROS = 3
+    End Enum
+
     Private _Klirothike As Boolean = False
     Public Property Klirothike As Int64
         Get

@@ -269,7 +269,7 @@ Namespace Global.BusinessClasses
         ''' <returns>
         ''' <c>true</c> if [is search property] [the specified property name]; otherwise, <c>false</c>.
         ''' </returns>
-        Public ReadOnly Property IsSearchProperty(propertyName As String) As Boolean
+        Public ReadOnly Property IsSearchProperty(propertyName As String) As Boolean Implements IBizService.IsSearchProperty
             Get
                 ' A name that is Nothing or not listed returns False.
                 Return _searchProperties.Contains(propertyName)
@@ -283,7 +283,7 @@ Namespace Global.BusinessClasses
         ''' <returns>
         ''' A list
         ''' </returns>
-        Public Function RetrieveList(filter As IFilter) As IList
+        Public Function RetrieveList(filter As IFilter) As IList Implements IBizService.RetrieveList
             Return Nothing
         End Function
 
@@ -293,13 +293,11 @@ Namespace Global.BusinessClasses
         ''' <value>
         ''' <c>true</c> if this instance is editable; otherwise, <c>false</c>.
         ''' </value>
-        Private ReadOnly Property IsEditableProperty(propertyName As String) As Boolean Implements IBizService.IsEditableProperty
-            Get
-                ' Every name is reported editable, including unknown names and Nothing. The
-                ' property is Private, so it is only reachable through IBizService.
-                Return True
-            End Get
-        End Property
+        Private Function IsEditableProperty(propertyName As String) As Boolean Implements IBizService.CanReadProperty
+            ' Every name is reported editable, including unknown names and Nothing. The
+            ' function is Private, so it is only reachable through IBizService.
+            Return True
+        End Function
     End Class
 
     ''' <summary>
@@ -328,7 +326,7 @@ Namespace Global.BusinessClasses
         ''' <returns>
         ''' <c>true</c> if [is search property] [the specified property name]; otherwise, <c>false</c>.
         ''' </returns>
-        Public ReadOnly Property IsSearchProperty(ByVal propertyName As String) As Boolean
+        Public ReadOnly Property IsSearchProperty(ByVal propertyName As String) As Boolean Implements IBizService.IsSearchProperty
             Get
                 Return _searchProperties.Contains(propertyName)
             End Get
@@ -343,7 +341,7 @@ Namespace Global.BusinessClasses
         ''' <returns>
         ''' A list
         ''' </returns>
-        Public Function RetrieveList(ByVal filter As IFilter) As IList
+        Public Function RetrieveList(ByVal filter As IFilter) As IList Implements IBizService.RetrieveList
             ' The filter is not applied. Every call builds new Invoice objects, so changes a
             ' caller makes do not carry into the next call.
             Dim list As New List(Of Invoice)
@@ -382,19 +380,17 @@ Namespace Global.BusinessClasses
         ''' <value>
         ''' <c>true</c> if this instance is editable; otherwise, <c>false</c>.
         ''' </value>
-        Private ReadOnly Property IsEditableProperty(propertyName As String) As Boolean Implements IBizService.IsEditableProperty
-            Get
-                ' Only "MoreInfo" is read-only. This answer does not depend on the Editable
-                ' attributes on Invoice, so "CustomerId" is reported True here even though it is
-                ' marked Editable(False).
-                Select Case propertyName
-                    Case "MoreInfo"
-                        Return False
-                    Case Else
-                        Return True
-                End Select
-            End Get
-        End Property
+        Private Function IsEditableProperty(propertyName As String) As Boolean Implements IBizService.CanReadProperty
+            ' Only "MoreInfo" is read-only. This answer does not depend on the Editable
+            ' attributes on Invoice, so "CustomerId" is reported True here even though it is
+            ' marked Editable(False).
+            Select Case propertyName
+                Case "MoreInfo"
+                    Return False
+                Case Else
+                    Return True
+            End Select
+        End Function
     End Class
 
     ''' <summary>

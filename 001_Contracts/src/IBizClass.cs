@@ -1,0 +1,9 @@
+namespace Contracts
+{
+    /// <summary>
+    /// The contract a business class is exported under (see BizClassAttribute).
+    /// </summary>
+    public interface IBizClass
+    {
+    }
+}
