@@ -44,4 +44,29 @@ Public Module Election
         Return id
     End Function
 
+    ''' <summary>
+    ''' Valid first-round ballots, up to seven names each, giving candidate number i + 1 votes(i)
+    ''' votes.
+    ''' </summary>
+    Public Sub Vote(db As TestDatabase, etosID As Long, melosID As Long, ParamArray votes As Integer())
+        Dim left = votes.ToArray(), arithmos = 0
+        While left.Any(Function(v) v > 0)
+            Dim names = Enumerable.Range(1, left.Length).Where(Function(n) left(n - 1) > 0).OrderByDescending(Function(n) left(n - 1)).Take(7).ToArray()
+            For Each n In names
+                left(n - 1) -= 1
+            Next
+            arithmos += 1
+            AddPsifodeltio(db, etosID, melosID, arithmos, names)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' A valid runoff ballot for a regular and a substitute candidate number (-1 for none).
+    ''' </summary>
+    Public Sub VoteRepeated(db As TestDatabase, etosID As Long, melosID As Long, arithmos As Integer, taktiko As Integer, anapliromatiko As Integer)
+        Dim psifodeltio As New clsPsifodeltioRepeated With {.SxolikoEtosID = etosID, .MelosEforeftikiID = melosID, .Egyro = True, .ArithmosPsifodeltiou = arithmos,
+            .KodikosPsifoforou = arithmos.ToString("0000"), .ArithmosYpopsifiouForTaktika = taktiko, .ArithmosYpopsifiouForAnapliromatika = anapliromatiko}
+        Assert.True(clsPsifodeltioRepeatedDB.SavePsifodeltioRepeated(db.Conn, psifodeltio, True, 0))
+    End Sub
+
 End Module

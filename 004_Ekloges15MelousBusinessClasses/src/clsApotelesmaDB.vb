@@ -45,9 +45,9 @@ Partial Public Class clsApotelesmaDB
             Dim cmdStatistikaFirst As OleDbCommand
             Dim transactionPraktiko As OleDbTransaction
 
-            ' GetUpperBound(0) is Length - 1. For example, 20 IDs give 19, and ReDim odp(19)
-            ' then gives 20 slots, 0 to 19.
-            arithmosApotelesmaton = ypopsifioiIDs.GetUpperBound(0)
+            ' One result per candidate ID. For example, 20 IDs give 20, and ReDim odp(20)
+            ' then gives 21 slots, 0 to 20, of which 0 to 19 are counted.
+            arithmosApotelesmaton = ypopsifioiIDs.Length
             synolo = 0
             egyra = 0
             akyra = 0
@@ -152,10 +152,13 @@ Partial Public Class clsApotelesmaDB
                                         transactionPraktiko = conn.BeginTransaction()
                                         If SavePraktikoFromApotelesma(conn, transactionPraktiko, cmdPraktikoMelos, sxolikoEtosID, praktikoTaktika, praktikoAnaplirom) Then
 
+                                            ' A tie list holding a single candidate is no tie
+                                            ' (only groups of two or more are flagged), so it
+                                            ' makes no runoff.
+                                            If apotelesmaTaktika.Count = 1 Then apotelesmaTaktika.Clear()
+                                            If apotelesmaAnaplirom.Count = 1 Then apotelesmaAnaplirom.Clear()
                                             arithmosIsobathmon = apotelesmaTaktika.Count + apotelesmaAnaplirom.Count
 
-                                            ' Any entry left in either tie list makes a runoff
-                                            ' needed.
                                             If arithmosIsobathmon > 0 Then
                                                 ReDim cmdYpopsifioiRepeated(arithmosIsobathmon)
                                                 For m = 0 To arithmosIsobathmon - 1
@@ -572,7 +575,7 @@ Partial Public Class clsApotelesmaDB
         Try
             ' This is the same bound the caller used to create the commands, so the indices
             ' line up.
-            arithmosApotelesmaton = ypopsifioiIDs.GetUpperBound(0)
+            arithmosApotelesmaton = ypopsifioiIDs.Length
 
             ' arxise ena-ena na bazeis apotelesmata
             For i = 0 To arithmosApotelesmaton - 1

@@ -153,6 +153,10 @@ Public Class clsApotelesmaRepeatedDB
                                         If SavePraktikoRepeatedFromApotelesma(conn, transactionPraktiko,
                                                                      cmdPraktikoRepeatedMelos, sxolikoEtosID,
                                                                      listPraktikoRepeatedNotKlirosi, listPraktikoRepeatedKlirosi) Then
+                                            ' A single candidate left in a tie list is no tie,
+                                            ' so it goes to no draw.
+                                            If listYpopsfioiRepeatedKlirosi.Count = 1 Then listYpopsfioiRepeatedKlirosi.Clear()
+                                            If listTaktikaIsobathmia.Count = 1 Then listTaktikaIsobathmia.Clear()
                                             Dim cntYpopsifoiForKlirosi As Integer = listYpopsfioiRepeatedKlirosi.Count + listTaktikaIsobathmia.Count
                                             ' If any candidate is left for a draw, the draw status
                                             ' becomes Pending and the ballot is not marked

@@ -1,0 +1,69 @@
+Public Class ResultTests
+
+    <Fact>
+    Public Sub FirstRoundResultCountsEveryCandidateAndWritesTheMinutes()
+        Using db As New TestDatabase
+            Dim etosID = NewSxolikoEtos(db)
+            Dim ids = AddYpopsifioi(db, etosID, "Α", "Β", "Γ", "Δ", "Ε")
+            Dim melosID = AddMelos(db, etosID)
+            AddPsifodeltio(db, etosID, melosID, 1, 5, 4, 3, 1)
+            AddPsifodeltio(db, etosID, melosID, 2, 5, 4, 3)
+            AddPsifodeltio(db, etosID, melosID, 3, 5, 4)
+            AddPsifodeltio(db, etosID, melosID, 4, 5)
+            AddPsifodeltio(db, etosID, melosID, 5)
+
+            Assert.Equal(0, clsApotelesmaDB.ComputeApotelesmaPsifoforiaFirst(db.Conn, etosID, clsYpopsifiosDB.GetAllYpopsifioiIDsOfSxolikoEtos(db.Conn, etosID)))
+
+            Dim result = clsApotelesmaDB.GetApotelesmaOfSxolikoEtos(db.Conn, etosID)
+            Assert.Equal({"Ε", "Δ", "Γ", "Α", "Β"}, result.Select(Function(a) a.Epwnymo))
+            Assert.Equal({4, 3, 2, 1, 0}, result.Select(Function(a) a.ArithmosPsifon))
+            Dim statistika = clsApotelesmaDB.GetStatistikaOfSxolikoEtos(db.Conn, etosID)
+            Assert.Equal({5, 0, 1}, {statistika.Egyra, statistika.Akyra, statistika.Lefka})
+            Dim praktiko = clsPraktikoMelosDB.GetPraktikoOfSxolikoEtos(db.Conn, etosID)
+            Assert.Equal({ids(4), ids(3), ids(2), ids(0), ids(1)}, praktiko.Select(Function(p) p.YpopsifiosID))
+            Assert.Equal({1, 2, 3, 4, 5}, praktiko.Select(Function(p) p.ThesiStoPraktiko))
+            Assert.DoesNotContain(praktiko, Function(p) p.TeleytaiaThesiIsobathmos)
+            Assert.Empty(clsYpopsifiosRepeatedDB.GetAllYpopsifioiRepeatedOfSxolikoEtos(db.Conn, etosID))
+            Assert.Equal(clsSxolikoEtos.StatusPsifoforiaRepeatedEnum.NotRequired, clsSxolikoEtosDB.GetStatusPsifoforiaRepeated(db.Conn, etosID))
+        End Using
+    End Sub
+
+End Class
+
+Public Class RunoffTests
+
+    ''' <summary>
+    ''' 22 candidates: 1–14 on 39…26 votes, 15 and 16 tied on 20 across the regular cut-off,
+    ''' 17–19 on 15…13, 20 and 21 tied on 10 across the substitute cut-off, 22 on 5.
+    ''' </summary>
+    Private Shared Function FirstRoundWithTies(db As TestDatabase, ByRef melosID As Long) As Long
+        Dim etosID = NewSxolikoEtos(db)
+        AddYpopsifioi(db, etosID, Enumerable.Range(1, 22).Select(Function(n) "Υ" & n.ToString("00")).ToArray())
+        melosID = AddMelos(db, etosID)
+        Vote(db, etosID, melosID, 39, 38, 37, 36, 35, 34, 33, 32, 31, 30, 29, 28, 27, 26, 20, 20, 15, 14, 13, 10, 10, 5)
+        Assert.Equal(0, clsApotelesmaDB.ComputeApotelesmaPsifoforiaFirst(db.Conn, etosID, clsYpopsifiosDB.GetAllYpopsifioiIDsOfSxolikoEtos(db.Conn, etosID)))
+        Return etosID
+    End Function
+
+    <Fact>
+    Public Sub TiesAcrossTheCutOffGoToTheRunoff()
+        Using db As New TestDatabase
+            Dim melosID As Long
+            Dim etosID = FirstRoundWithTies(db, melosID)
+
+            Dim praktiko = clsPraktikoMelosDB.GetPraktikoOfSxolikoEtos(db.Conn, etosID)
+            Assert.Equal(21, praktiko.Count)
+            Assert.Equal({15, 16}, praktiko.Where(Function(p) p.TeleytaiaThesiIsobathmos AndAlso p.TyposMelous = 1).Select(Function(p) p.ArithmosYpopsifiou))
+            Assert.Equal({20, 21}, praktiko.Where(Function(p) p.TeleytaiaThesiIsobathmos AndAlso p.TyposMelous = 2).Select(Function(p) p.ArithmosYpopsifiou))
+            Assert.Equal(clsSxolikoEtos.StatusPsifoforiaRepeatedEnum.Pending, clsSxolikoEtosDB.GetStatusPsifoforiaRepeated(db.Conn, etosID))
+
+            Assert.Equal(4, clsYpopsifiosRepeatedDB.GetAllYpopsifioiRepeatedOfSxolikoEtos(db.Conn, etosID).Count)
+            Assert.Equal({15, 16}, clsYpopsifiosRepeatedDB.GetYpopsifioiRepeatedOfSxolikoEtos(db.Conn, etosID, 1).Select(Function(y) y.ArithmosYpopsifiou).OrderBy(Function(n) n))
+            Dim ids = clsYpopsifiosRepeatedDB.GetIDsYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 2)
+            Dim arithmoi = clsYpopsifiosRepeatedDB.GetArithmoiYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 2)
+            Assert.Equal(arithmoi, ids.Select(Function(id) clsYpopsifiosDB.GetYpopsifios(db.Conn, id).ArithmosYpopsifiou))
+            Assert.Equal(2, clsYpopsifiosRepeatedDB.GetPlithosYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 2))
+        End Using
+    End Sub
+
+End Class
