@@ -66,4 +66,64 @@ Public Class RunoffTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RunoffResultLeavesATieToTheDrawAndCompletesWhenItIsBroken()
+        Using db As New TestDatabase
+            Dim melosID As Long
+            Dim etosID = FirstRoundWithTies(db, melosID)
+            VoteRepeated(db, etosID, melosID, 1, 15, 20)
+            VoteRepeated(db, etosID, melosID, 2, 15, 21)
+            VoteRepeated(db, etosID, melosID, 3, 15, 20)
+            VoteRepeated(db, etosID, melosID, 4, 16, 21)
+
+            Assert.Equal(0, ComputeRepeated(db, etosID))
+            Assert.Equal({3, 1, 2, 2}, clsApotelesmaRepeatedDB.GetApotelesmaRepeatedOfSxolikoEtos(db.Conn, etosID).Select(Function(a) a.ArithmosPsifon))
+            Assert.Equal(4, clsApotelesmaRepeatedDB.GetStatistikaRepeatedOfSxolikoEtos(db.Conn, etosID).Egyra)
+            Dim praktiko = clsPraktikoMelosDB.GetPraktikoRepeatedOfSxolikoEtos(db.Conn, etosID)
+            Assert.Equal(Enumerable.Range(1, 21), praktiko.Select(Function(p) p.ArithmosYpopsifiou))
+            Assert.Equal(Enumerable.Range(1, 21), praktiko.Select(Function(p) p.ThesiStoPraktiko))
+            Assert.Equal(15, praktiko.Where(Function(p) p.TyposMelous = 1).Count())
+            Assert.Equal({20, 21}, praktiko.Where(Function(p) p.TeleytaiaThesiIsobathmos).Select(Function(p) p.ArithmosYpopsifiou))
+            Assert.Equal(clsSxolikoEtos.StatusKlirosiEnum.Pending, clsSxolikoEtosDB.GetSxolikoEtos(db.Conn, etosID).StatusKlirosi)
+            Assert.Equal({20, 21}, clsYpopsifiosRepeatedKlirosiDB.GetAllYpopsifioiRepeatedKlirosiOfSxolikoEtos(db.Conn, etosID).Select(Function(k) k.ArithmosYpopsifiou))
+
+            VoteRepeated(db, etosID, melosID, 5, -1, 20)
+            Assert.Equal(0, ComputeRepeated(db, etosID))
+            Assert.Equal(clsSxolikoEtos.StatusPsifoforiaRepeatedEnum.Completed, clsSxolikoEtosDB.GetStatusPsifoforiaRepeated(db.Conn, etosID))
+            Assert.Empty(clsYpopsifiosRepeatedKlirosiDB.GetAllYpopsifioiRepeatedKlirosiOfSxolikoEtos(db.Conn, etosID))
+            Assert.Equal(3, clsPraktikoMelosDB.GetPraktikoRepeatedOfSxolikoEtos(db.Conn, etosID).Single(Function(p) p.ArithmosYpopsifiou = 20).ArithmosPsifonRepeated)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheDrawFillsThePlaceOnceAndCompletes()
+        Using db As New TestDatabase
+            Dim melosID As Long
+            Dim etosID = FirstRoundWithTies(db, melosID)
+            VoteRepeated(db, etosID, melosID, 1, 15, 20)
+            VoteRepeated(db, etosID, melosID, 2, 16, 21)
+            VoteRepeated(db, etosID, melosID, 3, 15, -1)
+            ComputeRepeated(db, etosID)
+
+            Dim klirosi = clsYpopsifiosRepeatedKlirosiDB.GetAllYpopsifioiRepeatedKlirosiOfSxolikoEtos(db.Conn, etosID)
+            Dim anapliromatika = klirosi.Where(Function(k) k.Typos = 2).ToList()
+            Assert.Equal(2, anapliromatika.Count)
+            Assert.Equal(0, clsKlirosiDB.ComputeKlirosi(New List(Of clsYpopsifiosRepeatedKlirosi), anapliromatika, db.Conn, etosID, 0, 1, False, True))
+
+            Dim drawn = anapliromatika.Single(Function(k) k.Klirothike = -1)
+            Assert.Equal({drawn.ArithmosYpopsifiou}, clsYpopsifiosRepeatedKlirosiDB.GetAllYpopsifioiRepeatedKlirosiOfSxolikoEtos(db.Conn, etosID).Where(Function(k) k.Klirothike <> 0).Select(Function(k) k.ArithmosYpopsifiou))
+            Dim praktiko = clsPraktikoMelosDB.GetPraktikoKlirosiSxolikoEtos(db.Conn, etosID)
+            Assert.Equal(Enumerable.Range(1, 20), praktiko.Select(Function(p) p.ThesiStoPraktiko))
+            Assert.Equal(Enumerable.Range(1, 19).Append(drawn.ArithmosYpopsifiou), praktiko.Select(Function(p) p.ArithmosYpopsifiou))
+            Assert.Equal(20, clsPraktikoMelosDB.GetPlithosMeliInPraktikoKlirosisOfSxolikoEtos(db.Conn, etosID))
+            Assert.Equal(clsSxolikoEtos.StatusKlirosiEnum.Completed, clsSxolikoEtosDB.GetSxolikoEtos(db.Conn, etosID).StatusKlirosi)
+        End Using
+    End Sub
+
+    Private Shared Function ComputeRepeated(db As TestDatabase, etosID As Long) As Byte
+        Return clsApotelesmaRepeatedDB.ComputeApotelesmaPsifoforiRepeated(db.Conn, etosID,
+            clsYpopsifiosRepeatedDB.GetIDsYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 1), clsYpopsifiosRepeatedDB.GetArithmoiYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 1),
+            clsYpopsifiosRepeatedDB.GetIDsYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 2), clsYpopsifiosRepeatedDB.GetArithmoiYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 2))
+    End Function
+
 End Class

@@ -341,7 +341,9 @@ Public Class clsKlirosiDB
 			Next
 
 
-			For Each praktMelos In (From pm In listPraktikoRepeated Where pm.TyposMelous = 2 And pm.Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_APPOINTED And pm.TeleytaiaThesiIsobathmos = False)
+			' Members first elected regular (TyposMelousArxika 1) were placed above, so they are
+			' left out here and each member is written once.
+			For Each praktMelos In (From pm In listPraktikoRepeated Where pm.TyposMelous = 2 And pm.Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_APPOINTED And pm.TyposMelousArxika <> 1 And pm.TeleytaiaThesiIsobathmos = False)
 				currThesi += 1
 				praktMelos.ThesiStoPraktiko = currThesi
 				listPraktikoKlirosi.Add(praktMelos)
