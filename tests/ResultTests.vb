@@ -28,6 +28,28 @@ Public Class ResultTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LiveResultsShowVotesSharesAndRanksWithoutWriting()
+        Using db As New TestDatabase
+            Dim etosID = NewSxolikoEtos(db)
+            AddYpopsifioi(db, etosID, "Α", "Β", "Γ")
+            Dim melosID = AddMelos(db, etosID)
+            AddPsifodeltio(db, etosID, melosID, 1, 2, 3)
+            AddPsifodeltio(db, etosID, melosID, 2, 2)
+            AddPsifodeltio(db, etosID, melosID, 3)
+
+            Dim list = clsYpopsifiosDB.GetAllYpopsifioiForApotelesmaInProgress(db.Conn, etosID)
+            Dim statistika As New clsStatistika, shown As List(Of clsApotelesmaInProgress) = Nothing
+            Assert.True(clsApotelesmaInProgressDB.GetScreenshotApotelesmaFirst(db.Conn, etosID, 2, list, statistika, shown))
+            Assert.Equal({0, 2, 1}, list.Select(Function(y) y.ArithmosPsifon))
+            Assert.Equal(2 / 3, list(1).PosostoPsifon, 6)
+            Assert.Equal({2, 3}, shown.Select(Function(y) y.ArithmosYpopsifiou))
+            Assert.Equal({1, 2}, shown.Select(Function(y) y.AA))
+            Assert.Equal({3, 1}, {statistika.Egyra, statistika.Lefka})
+            Assert.Empty(clsApotelesmaDB.GetApotelesmaOfSxolikoEtos(db.Conn, etosID))
+        End Using
+    End Sub
+
 End Class
 
 Public Class RunoffTests
@@ -117,6 +139,27 @@ Public Class RunoffTests
             Assert.Equal(Enumerable.Range(1, 19).Append(drawn.ArithmosYpopsifiou), praktiko.Select(Function(p) p.ArithmosYpopsifiou))
             Assert.Equal(20, clsPraktikoMelosDB.GetPlithosMeliInPraktikoKlirosisOfSxolikoEtos(db.Conn, etosID))
             Assert.Equal(clsSxolikoEtos.StatusKlirosiEnum.Completed, clsSxolikoEtosDB.GetSxolikoEtos(db.Conn, etosID).StatusKlirosi)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LiveRunoffResultsShowVotesAndRanksWithoutWriting()
+        Using db As New TestDatabase
+            Dim melosID As Long
+            Dim etosID = FirstRoundWithTies(db, melosID)
+            VoteRepeated(db, etosID, melosID, 1, 16, 21)
+            VoteRepeated(db, etosID, melosID, 2, 16, -1)
+
+            Dim taktika = clsYpopsifiosRepeatedDB.GetAllYpopsifioiRepeatedForApotelesmaRepeatedInProgress(db.Conn, etosID, 1)
+            Dim anapliromatika = clsYpopsifiosRepeatedDB.GetAllYpopsifioiRepeatedForApotelesmaRepeatedInProgress(db.Conn, etosID, 2)
+            Dim statistika As New clsStatistika, shownTaktika As List(Of clsApotelesmaInProgress) = Nothing, shownAnapliromatika As List(Of clsApotelesmaInProgress) = Nothing
+            Assert.True(clsApotelesmaRepeatedInProgressDB.GetScreenshotApotelesmaRepeated(db.Conn, etosID, 5, taktika, anapliromatika, statistika, shownTaktika, shownAnapliromatika))
+            Assert.Equal({16, 15}, shownTaktika.Select(Function(y) y.ArithmosYpopsifiou))
+            Assert.Equal({2, 0}, shownTaktika.Select(Function(y) y.ArithmosPsifon))
+            Assert.Equal({21, 20}, shownAnapliromatika.Select(Function(y) y.ArithmosYpopsifiou))
+            Assert.Equal(1.0, shownTaktika(0).PosostoPsifon)
+            Assert.Equal(2, statistika.Egyra)
+            Assert.Empty(clsApotelesmaRepeatedDB.GetApotelesmaRepeatedOfSxolikoEtos(db.Conn, etosID))
         End Using
     End Sub
 
