@@ -139,6 +139,10 @@ Public Class RunoffTests
             Assert.Equal(Enumerable.Range(1, 19).Append(drawn.ArithmosYpopsifiou), praktiko.Select(Function(p) p.ArithmosYpopsifiou))
             Assert.Equal(20, clsPraktikoMelosDB.GetPlithosMeliInPraktikoKlirosisOfSxolikoEtos(db.Conn, etosID))
             Assert.Equal(clsSxolikoEtos.StatusKlirosiEnum.Completed, clsSxolikoEtosDB.GetSxolikoEtos(db.Conn, etosID).StatusKlirosi)
+
+            Assert.True(clsSxolikoEtosDB.DeleteKlirosi(db.Conn, etosID))
+            Assert.Equal(0, clsPraktikoMelosDB.GetPlithosMeliInPraktikoKlirosisOfSxolikoEtos(db.Conn, etosID))
+            Assert.All(clsYpopsifiosRepeatedKlirosiDB.GetAllYpopsifioiRepeatedKlirosiOfSxolikoEtos(db.Conn, etosID), Sub(k) Assert.Equal(0, k.Klirothike))
         End Using
     End Sub
 
