@@ -146,6 +146,9 @@ Public Class RecordTests
             ballot.ArithmosYpopsifiou1 = 5
             Assert.True(clsPsifodeltioDB.SavePsifodeltio(db.Conn, ballot, False, 0))
             Assert.Equal(5, clsPsifodeltioDB.GetPsifodeltio(db.Conn, id).ArithmosYpopsifiou1)
+            ballot = clsPsifodeltioDB.GetPsifodeltio(db.Conn, id)
+            ballot.ArithmosYpopsifiou2 = 6
+            Assert.True(clsPsifodeltioDB.SavePsifodeltio(db.Conn, ballot, False, 0))
             Assert.Equal(2, clsPsifodeltioDB.GetAllPsifodeltiaOfSxolikoEtos(db.Conn, etosID).Count)
             Assert.Equal(2, clsPsifodeltioDB.GetAllPsifodeltiaMelousOfSxolikoEtos(db.Conn, etosID, melosID).Count)
             Assert.Empty(clsPsifodeltioDB.GetAllPsifodeltiaMelousOfSxolikoEtos(db.Conn, etosID, melosID + 1))
@@ -180,6 +183,9 @@ Public Class RecordTests
             ballot.ArithmosYpopsifiouForAnapliromatika = 4
             Assert.True(clsPsifodeltioRepeatedDB.SavePsifodeltioRepeated(db.Conn, ballot, False, 0))
             Assert.Equal(4, clsPsifodeltioRepeatedDB.GetPsifodeltioRepeated(db.Conn, id).ArithmosYpopsifiouForAnapliromatika)
+            ballot = clsPsifodeltioRepeatedDB.GetPsifodeltioRepeated(db.Conn, id)
+            ballot.ArithmosYpopsifiouForTaktika = 3
+            Assert.True(clsPsifodeltioRepeatedDB.SavePsifodeltioRepeated(db.Conn, ballot, False, 0))
             Assert.Equal(2, clsPsifodeltioRepeatedDB.GetAllPsifodeltiaRepeatedOfSxolikoEtos(db.Conn, etosID).Count)
             Assert.Equal(2, clsPsifodeltioRepeatedDB.GetAllPsifodeltiaRepeatedMelousOfSxolikoEtos(db.Conn, etosID, melosID).Count)
 

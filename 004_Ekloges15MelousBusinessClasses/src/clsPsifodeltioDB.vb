@@ -82,9 +82,6 @@ Public Class clsPsifodeltioDB
 
                         While reader.Read
 
-                            ' MelosEforeftikiID is never set here, because SetPsifodeltioObject
-                            ' does not read ΜΕΛΟΣ_ΕΦΟΡΕΥΤΙΚΗΣ_ID. The objects in this list keep
-                            ' the default value.
                             Dim psifodeltio As New clsPsifodeltio
                             SetPsifodeltioObject(psifodeltio, reader)
                             tmpList.Add(psifodeltio)
@@ -135,9 +132,8 @@ Public Class clsPsifodeltioDB
 
                         While reader.Read
 
-                            ' MelosEforeftikiID is set from the filter value, because
-                            ' SetPsifodeltioObject does not read that column. It does not
-                            ' overwrite this value.
+                            ' MelosEforeftikiID is set from the filter value, and
+                            ' SetPsifodeltioObject reads the same value from the row.
                             Dim psifodeltio As New clsPsifodeltio With { _
                                     .MelosEforeftikiID = melosEforeftikiID}
                             SetPsifodeltioObject(psifodeltio, reader)
@@ -472,6 +468,7 @@ Public Class clsPsifodeltioDB
                 tmpPsifodeltio.ID = .ID
                 tmpPsifodeltio.SxolikoEtosID = .SxolikoEtosID
                 tmpPsifodeltio.MelosEforeftikiID = .MelosEforeftikiID
+                tmpPsifodeltio.KodikosPsifoforou = .KodikosPsifoforou
                 tmpPsifodeltio.ArithmosPsifodeltiou = .ArithmosPsifodeltiou
                 tmpPsifodeltio.Egyro = .Egyro
                 tmpPsifodeltio.ArithmosYpopsifiou1 = .ArithmosYpopsifiou1
@@ -501,6 +498,7 @@ Public Class clsPsifodeltioDB
         With psifodeltio
             .ID = clsDataTools.GetDBValueLong(reader.Item("ID"))
             .SxolikoEtosID = clsDataTools.GetDBValueLong(reader.Item("ΣΧΟΛΙΚΟ_ΕΤΟΣ_ID"))
+            .MelosEforeftikiID = clsDataTools.GetDBValueLong(reader.Item("ΜΕΛΟΣ_ΕΦΟΡΕΥΤΙΚΗΣ_ID"))
             .Egyro = clsDataTools.GetDBValueBoolean(reader.Item("ΕΓΚΥΡΟ"))
             .ArithmosPsifodeltiou = clsDataTools.GetDBValueInteger(reader.Item("ΑΡΙΘΜΟΣ_ΨΗΦΟΔΕΛΤΙΟΥ"))
             .ArithmosYpopsifiou1 = clsDataTools.GetDBValueInteger(reader.Item("ΑΡΙΘΜΟΣ_ΥΠΟΨΗΦΙΟΥ_1"))

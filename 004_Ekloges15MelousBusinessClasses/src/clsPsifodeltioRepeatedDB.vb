@@ -101,8 +101,8 @@ Public Class clsPsifodeltioRepeatedDB
                If cn.State = ConnectionState.Open Then
                   reader = cmd.ExecuteReader()
                   Do While reader.Read
-                     ' SetPsifodeltioRepeatedObject does not read ΜΕΛΟΣ_ΕΦΟΡΕΥΤΙΚΗΣ_ID, so the
-                     ' member is taken from the filter argument.
+                     ' The member is also the filter argument; SetPsifodeltioRepeatedObject
+                     ' reads the same value from the row.
                      obj = New clsPsifodeltioRepeated() With {.MelosEforeftikiID = melosEforeftikiID}
                      SetPsifodeltioRepeatedObject(obj, reader)
                      objColl.Add(obj)
@@ -352,13 +352,14 @@ Public Class clsPsifodeltioRepeatedDB
 
    ''' <summary>
    ''' Fills the object from the current reader row and marks it Normal, since it matches the stored
-   ''' row. ΜΕΛΟΣ_ΕΦΟΡΕΥΤΙΚΗΣ_ID and ΚΩΔΙΚΟΣ_ΨΗΦΟΦΟΡΟΥ are not read here.
+   ''' row. ΚΩΔΙΚΟΣ_ΨΗΦΟΦΟΡΟΥ is not read here.
    ''' </summary>
    Public Shared Sub SetPsifodeltioRepeatedObject(ByRef psifodeltioRepeated As clsPsifodeltioRepeated, ByRef reader As OleDbDataReader)
 
       With psifodeltioRepeated
          .ID = clsDataTools.GetDBValueLong(reader("ID"))
          .SxolikoEtosID = clsDataTools.GetDBValueLong(reader("ΣΧΟΛΙΚΟ_ΕΤΟΣ_ID"))
+         .MelosEforeftikiID = clsDataTools.GetDBValueLong(reader("ΜΕΛΟΣ_ΕΦΟΡΕΥΤΙΚΗΣ_ID"))
          .Egyro = clsDataTools.GetDBValueBoolean(reader("ΕΓΚΥΡΟ"))
          .ArithmosPsifodeltiou = clsDataTools.GetDBValueInteger(reader("ΑΡΙΘΜΟΣ_ΨΗΦΟΔΕΛΤΙΟΥ"))
          .ArithmosYpopsifiouForTaktika = clsDataTools.GetDBValueInteger(reader("ΑΡΙΘΜΟΣ_ΥΠΟΨΗΦΙΟΥ_ΤΑΚΤΙΚΟ"))
