@@ -118,6 +118,22 @@ Public Class RunoffTests
     End Sub
 
     <Fact>
+    Public Sub ATieBrokenInTheRunoffLeavesNoOneToTheDraw()
+        Using db As New TestDatabase
+            Dim etosID = NewSxolikoEtos(db)
+            AddYpopsifioi(db, etosID, "Α", "Β", "Γ", "Δ", "Ε")
+            Dim melosID = AddMelos(db, etosID)
+            Vote(db, etosID, melosID, 4, 3, 2, 1, 1)
+            Assert.Equal(0, clsApotelesmaDB.ComputeApotelesmaPsifoforiaFirst(db.Conn, etosID, clsYpopsifiosDB.GetAllYpopsifioiIDsOfSxolikoEtos(db.Conn, etosID)))
+            VoteRepeated(db, etosID, melosID, 1, 4, -1)
+
+            Assert.Equal(0, ComputeRepeated(db, etosID))
+            Assert.Empty(clsYpopsifiosRepeatedKlirosiDB.GetAllYpopsifioiRepeatedKlirosiOfSxolikoEtos(db.Conn, etosID))
+            Assert.Equal(clsSxolikoEtos.StatusPsifoforiaRepeatedEnum.Completed, clsSxolikoEtosDB.GetStatusPsifoforiaRepeated(db.Conn, etosID))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TheDrawFillsThePlaceOnceAndCompletes()
         Using db As New TestDatabase
             Dim melosID As Long

@@ -121,9 +121,9 @@ Partial Public Class clsApotelesmaDB
                                 ' come after the commit to see the rows just written. The rows
                                 ' come back ordered by votes descending, then by surname and
                                 ' name, and ComputeTheseisInPraktiko depends on that order for
-                                ' positions.
+                                ' positions. After a rollback the praktiko is not rebuilt.
                                 apotelesmata = GetApotelesmaOfSxolikoEtos(strConn, sxolikoEtosID)
-                                If apotelesmata IsNot Nothing Then
+                                If retVal = 1 AndAlso apotelesmata IsNot Nothing Then
                                     praktikoTaktika = New List(Of clsPraktikoMelos)
                                     praktikoAnaplirom = New List(Of clsPraktikoMelos)
                                     apotelesmaTaktika = New List(Of clsApotelesma)
@@ -233,7 +233,7 @@ Partial Public Class clsApotelesmaDB
                         cmdDeletePsifodeltiaRepeated.Dispose()
                         cmdDeleteApotelesmaRepeated.Dispose()
                         cmdDeleteStatistikaRepeated.Dispose()
-                        cmdDeletePaktikoEforeftikis.Dispose()
+                        cmdDeletePaktikoEforeftikisRepeated.Dispose()
                         cmdDeleteYpopsifioiRepeatedKlirosi.Dispose()
                         cmdDeletePaktikoEforeftikisRepeatedKlirosi.Dispose()
                         transaction.Dispose()
@@ -419,6 +419,7 @@ Partial Public Class clsApotelesmaDB
                     End With        ' Edw kleinei to With gia to psifodeltio
 
                 Loop
+                reader.Close()
             End Using
 
             Return True

@@ -106,7 +106,7 @@ Public Class clsApotelesmaRepeatedDB
 
 
                                 ' This reads through a new connection, so it sees only committed
-                                ' rows.
+                                ' rows. After a rollback the minutes are not rebuilt.
                                 Dim listApotelesmaRepeated = GetApotelesmaRepeatedOfSxolikoEtos(strConn, sxolikoEtosID)
                                 ' Type 1 is a regular candidate and type 2 a substitute, the same
                                 ' codes SaveApotelesmaRepeated writes.
@@ -117,7 +117,7 @@ Public Class clsApotelesmaRepeatedDB
                                 ' First-ballot substitutes tied for last place are excluded; only
                                 ' untied ones are carried into the repeat minutes.
                                 Dim listPraktikoFirstForAnapliromatikaNotIsobathmoi As List(Of clsPraktikoMelos) = listPraktikoFirst.Where(Function(praktMelos) (praktMelos.TyposMelous = 2) And (Not praktMelos.TeleytaiaThesiIsobathmos)).ToList()
-                                If (Not listApotelesmaRepeated Is Nothing) And (Not listPraktikoFirst Is Nothing) Then
+                                If result = 1 And (Not listApotelesmaRepeated Is Nothing) And (Not listPraktikoFirst Is Nothing) Then
                                     Dim listPraktikoRepeatedNotKlirosi As New List(Of clsPraktikoMelos) 'Ενδεικτική
                                     Dim listPraktikoRepeatedKlirosi As New List(Of clsPraktikoMelos) 'Rezerva
                                     '===================ΚΛΗΡΩΣΗ========================
@@ -365,6 +365,7 @@ Public Class clsApotelesmaRepeatedDB
                         End If
                     End With
                 Loop
+                reader.Close()
             End Using
             Return True
         Catch ex As Exception
