@@ -159,6 +159,11 @@ Public Class RunoffTests
             Assert.True(clsSxolikoEtosDB.DeleteKlirosi(db.Conn, etosID))
             Assert.Equal(0, clsPraktikoMelosDB.GetPlithosMeliInPraktikoKlirosisOfSxolikoEtos(db.Conn, etosID))
             Assert.All(clsYpopsifiosRepeatedKlirosiDB.GetAllYpopsifioiRepeatedKlirosiOfSxolikoEtos(db.Conn, etosID), Sub(k) Assert.Equal(0, k.Klirothike))
+
+            clsKlirosiDB.ComputeKlirosi(New List(Of clsYpopsifiosRepeatedKlirosi), anapliromatika, db.Conn, etosID, 0, 1, False, True)
+            clsPsifoforosDB.SaveListKodikoiPsifoforon(db.Conn, clsPsifoforosDB.CreateListKodikonPsifoforon(etosID, 2, 1, 2), etosID, 2)
+            Assert.True(clsSxolikoEtosDB.DeleteSxolikoEtos(db.Conn, etosID))
+            Assert.Equal(0, db.RowsOfSxolikoEtos(etosID))
         End Using
     End Sub
 

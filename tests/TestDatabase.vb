@@ -21,6 +21,29 @@ Public Class TestDatabase
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The rows left that name the school year, over every table of the schema that has the column.
+    ''' </summary>
+    Public Function RowsOfSxolikoEtos(etosID As Long) As Integer
+        Dim rows = 0
+        Using connection As New OleDbConnection(Conn)
+            connection.Open()
+            Dim tables As New List(Of String)
+            Using command As New OleDbCommand("SELECT m.name FROM sqlite_master m, pragma_table_info(m.name) c WHERE m.type='table' AND c.name='ΣΧΟΛΙΚΟ_ΕΤΟΣ_ID'", connection), reader = command.ExecuteReader()
+                While reader.Read()
+                    tables.Add(reader(0).ToString())
+                End While
+            End Using
+            For Each table In tables
+                Using command As New OleDbCommand("SELECT COUNT(*) FROM " & table & " WHERE ΣΧΟΛΙΚΟ_ΕΤΟΣ_ID=?", connection)
+                    command.Parameters.AddWithValue("ΣΧΟΛΙΚΟ_ΕΤΟΣ_ID", etosID)
+                    rows += CInt(command.ExecuteScalar())
+                End Using
+            Next
+        End Using
+        Return rows
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each file In Directory.GetFiles(IO.Path.GetDirectoryName(Path), IO.Path.GetFileName(Path) & "*")
             IO.File.Delete(file)

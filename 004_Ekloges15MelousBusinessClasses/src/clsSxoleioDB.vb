@@ -199,8 +199,8 @@ Public Class clsSxoleioDB
 
                     'Πάρε όλα τα Σχολικά Έτη του Σχολείου...
                     Dim lstSxolikaEti As List(Of clsSxolikoEtos) = BusinessClasses.clsSxolikoEtosDB.GetAllSxolikaEtiOfSxoleio(strConn, ID)
-                    ' When the list is Nothing, neither the years nor the school are deleted, no
-                    ' Commit or Rollback is called, and the method still returns True.
+                    ' When the list is Nothing, neither the years nor the school are deleted and
+                    ' the method returns False; closing the connection drops the transaction.
                     If Not lstSxolikaEti Is Nothing Then
                         'Διέγραψέ τα ένα-ένα...
                         For Each sxolikoEtos As BusinessClasses.clsSxolikoEtos In lstSxolikaEti
@@ -238,6 +238,8 @@ Public Class clsSxoleioDB
                         Else
                             transaction.Rollback()
                         End If
+                    Else
+                        bRes = False
                     End If
                     conn.Close()
                 End If

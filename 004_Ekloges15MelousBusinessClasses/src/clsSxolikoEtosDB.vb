@@ -198,12 +198,14 @@ Public Class clsSxolikoEtosDB
 
     ''' <summary>
     ''' Opens its own connection and transaction around the delete overload that takes a
-    ''' transaction. It commits when that overload reports success and rolls back otherwise. The
-    ''' wait cursor is set here and reset on both exit paths.
+    ''' transaction. It commits when that overload reports success and rolls back otherwise, and
+    ''' then shows a message and returns False. The wait cursor is set here and reset on both exit
+    ''' paths.
     ''' </summary>
     Public Shared Function DeleteSxolikoEtos(ByVal strConn As String, ByVal ID As Long) As Boolean
         clsWindowsTools.SetWaitCursor()
         Dim transaction As OleDbTransaction = Nothing
+        Dim deleted As Boolean = False
         Try
             Using conn = New OleDbConnection(strConn)
                 conn.Open()
@@ -211,6 +213,7 @@ Public Class clsSxolikoEtosDB
                     transaction = conn.BeginTransaction
                     If DeleteSxolikoEtos(conn, transaction, ID) Then
                         transaction.Commit()
+                        deleted = True
                     Else
                         transaction.Rollback()
                     End If
@@ -218,7 +221,8 @@ Public Class clsSxolikoEtosDB
                 conn.Close()
             End Using
             clsWindowsTools.SetNormalCursor()
-            Return True
+            If Not deleted Then MessageBox.Show("Σφάλμα στη διαγραφή του Σχολικού Έτους.", "Διαγραφή Σχολικού Έτους", MessageBoxButton.OK, MessageBoxImage.Information)
+            Return deleted
         Catch ex As Exception
             clsWindowsTools.SetNormalCursor()
             MessageBox.Show("Σφάλμα στη διαγραφή του Σχολικού Έτους." & vbCrLf & ex.Message, "Διαγραφή Σχολικού Έτους", MessageBoxButton.OK, MessageBoxImage.Information)
@@ -316,6 +320,18 @@ Public Class clsSxolikoEtosDB
                 .Transaction = transaction
                 .ExecuteNonQuery()
             End With
+
+            ' The statistics, the runoff minutes, the draw and the voter codes of the year go too.
+            For Each table In {"ΣΤΑΤΙΣΤΙΚΑ_ΠΡΩΤΗΣ", "ΣΤΑΤΙΣΤΙΚΑ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ", "ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ", "ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ_ΚΛΗΡΩΣΗ", "ΥΠΟΨΗΦΙΟΙ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ_ΚΛΗΡΩΣΗ", "ΚΩΔΙΚΟΙ_ΨΗΦΟΦΟΡΩΝ"}
+                command = conn.CreateCommand
+                With command
+                    .CommandText = "DELETE FROM " & table & " WHERE ΣΧΟΛΙΚΟ_ΕΤΟΣ_ID=?"
+                    .CommandType = Data.CommandType.Text
+                    .Parameters.AddWithValue("ΣΧΟΛΙΚΟ_ΕΤΟΣ_ID", ID)
+                    .Transaction = transaction
+                    .ExecuteNonQuery()
+                End With
+            Next
 
             command = conn.CreateCommand
             With command
