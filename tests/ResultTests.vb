@@ -85,6 +85,8 @@ Public Class RunoffTests
             Dim arithmoi = clsYpopsifiosRepeatedDB.GetArithmoiYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 2)
             Assert.Equal(arithmoi, ids.Select(Function(id) clsYpopsifiosDB.GetYpopsifios(db.Conn, id).ArithmosYpopsifiou))
             Assert.Equal(2, clsYpopsifiosRepeatedDB.GetPlithosYpopsifionRepeatedOfSxolikoEtos(db.Conn, etosID, 2))
+            Dim ypopsifios = clsYpopsifiosRepeatedDB.GetAllYpopsifioiRepeatedOfSxolikoEtos(db.Conn, etosID).First()
+            Assert.Equal(ypopsifios.YpopsifiosID, clsYpopsifiosRepeatedDB.CopyFrom(ypopsifios).YpopsifiosID)
         End Using
     End Sub
 

@@ -431,6 +431,7 @@ Public Class clsYpopsifiosRepeatedDB
             With ypopsifiosRepeatedFrom
                 ypopsifiosRepeated.ID = .ID
                 ypopsifiosRepeated.SxolikoEtosID = .SxolikoEtosID
+                ypopsifiosRepeated.YpopsifiosID = .YpopsifiosID
                 ypopsifiosRepeated.ArithmosYpopsifiou = .ArithmosYpopsifiou
                 ypopsifiosRepeated.Epwnymo = .Epwnymo
                 ypopsifiosRepeated.Onoma = .Onoma
