@@ -46,6 +46,10 @@ Public Class ResultTests
             Assert.Equal({2, 3}, shown.Select(Function(y) y.ArithmosYpopsifiou))
             Assert.Equal({1, 2}, shown.Select(Function(y) y.AA))
             Assert.Equal({3, 1}, {statistika.Egyra, statistika.Lefka})
+            Dim changed As New List(Of String)
+            AddHandler statistika.PropertyChanged, Sub(sender, e) changed.Add(e.PropertyName)
+            statistika.Akyra = 1
+            Assert.Equal({"Akyra", "SynoloPsifodeltion", "EgyraPososto", "AkyraPososto", "LefkaPososto"}, changed)
             Assert.Empty(clsApotelesmaDB.GetApotelesmaOfSxolikoEtos(db.Conn, etosID))
         End Using
     End Sub

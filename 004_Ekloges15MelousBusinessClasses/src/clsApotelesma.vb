@@ -83,6 +83,7 @@ Public Class clsApotelesma
             If ApotelesmaData.Epwnymo <> value Then
                 ApotelesmaData.Epwnymo = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Epwnymo"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullName"))
             End If
         End Set
     End Property
@@ -95,6 +96,7 @@ Public Class clsApotelesma
             If ApotelesmaData.Onoma <> value Then
                 ApotelesmaData.Onoma = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Onoma"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullName"))
             End If
         End Set
     End Property

@@ -58,7 +58,7 @@ Public Class clsApotelesmaInProgress
     ''' </summary>
     Default Public ReadOnly Property PosostoPsifonWithCaption(ByVal caption As String) As String
         Get
-            Return String.Format(caption + "{0}", _PosostoPsifon.ToString("P2"))
+            Return String.Format("{0}{1}", caption, _PosostoPsifon.ToString("P2"))
         End Get
     End Property
 

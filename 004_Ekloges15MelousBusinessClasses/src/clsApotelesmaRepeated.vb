@@ -66,6 +66,7 @@ Public Class clsApotelesmaRepeated
             If (ApotelesmaRepeatedData.Epwnymo <> value) Then
                 ApotelesmaRepeatedData.Epwnymo = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Epwnymo"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullName"))
             End If
         End Set
     End Property
@@ -78,6 +79,7 @@ Public Class clsApotelesmaRepeated
             If (ApotelesmaRepeatedData.Onoma <> value) Then
                 ApotelesmaRepeatedData.Onoma = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Onoma"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullName"))
             End If
         End Set
     End Property

@@ -57,6 +57,8 @@ Public Class clsMelosEforeftiki
             If Not meliEforeftikiData.Epwnymo = value Then
                 meliEforeftikiData.Epwnymo = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Epwnymo"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullName"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullNameWithTmima"))
             End If
         End Set
     End Property
@@ -69,6 +71,8 @@ Public Class clsMelosEforeftiki
             If Not meliEforeftikiData.Onoma = value Then
                 meliEforeftikiData.Onoma = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Onoma"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullName"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullNameWithTmima"))
             End If
         End Set
     End Property
@@ -81,6 +85,7 @@ Public Class clsMelosEforeftiki
             If Not meliEforeftikiData.Tmima = value Then
                 meliEforeftikiData.Tmima = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Tmima"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullNameWithTmima"))
             End If
         End Set
     End Property

@@ -107,6 +107,7 @@ Public Class clsPraktikoMelos
             If PraktikoMelosData.Epwnymo <> value Then
                 PraktikoMelosData.Epwnymo = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Epwnymo"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullName"))
             End If
         End Set
     End Property
@@ -119,13 +120,14 @@ Public Class clsPraktikoMelos
             If PraktikoMelosData.Onoma <> value Then
                 PraktikoMelosData.Onoma = value
                 OnPropertyChanged(Me, New PropertyChangedEventArgs("Onoma"))
+                OnPropertyChanged(Me, New PropertyChangedEventArgs("FullName"))
             End If
         End Set
     End Property
 
     ''' <summary>
-    ''' This property is computed on each read. No change notice is raised for it when Epwnymo or
-    ''' Onoma changes, so bound views of FullName refresh only when they read it again.
+    ''' This property is computed on each read. Epwnymo and Onoma raise its change notice, so bound
+    ''' views of FullName refresh with them.
     ''' </summary>
     Public ReadOnly Property FullName() As String
         Get

@@ -51,9 +51,12 @@ Public Class clsStatistika
             If StatistikaData.Egyra <> value Then
                 StatistikaData.Egyra = value
                 OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Egyra"))
-                ' The total is derived from Egyra, so bound views of it must be told to
-                ' refresh as well.
+                ' The total and every share are derived from Egyra, so bound views of them must
+                ' be told to refresh as well.
                 OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("SynoloPsifodeltion"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("EgyraPososto"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("AkyraPososto"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("LefkaPososto"))
 
             End If
 
@@ -70,6 +73,9 @@ Public Class clsStatistika
                 StatistikaData.Akyra = value
                 OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Akyra"))
                 OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("SynoloPsifodeltion"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("EgyraPososto"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("AkyraPososto"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("LefkaPososto"))
 
             End If
 
@@ -85,8 +91,10 @@ Public Class clsStatistika
         Set(value As Integer)
             If StatistikaData.Lefka <> value Then
                 StatistikaData.Lefka = value
-                ' Lefka is not part of the total, so no total notification is raised here.
+                ' Lefka is not part of the total, so no total notification is raised here; only
+                ' its own share changes.
                 OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Lefka"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("LefkaPososto"))
 
             End If
 
@@ -139,13 +147,13 @@ Public Class clsStatistika
 
 
     ''' <summary>
-    ''' caption is joined into the format string, so braces inside it are read as format items.
-    ''' The number gets group separators and no decimals, e.g. "Total: " with 1234 gives "Total:
-    ''' 1,234" in an English culture.
+    ''' caption is put in front as it is; braces inside it are plain text. The number gets group
+    ''' separators and no decimals, e.g. "Total: " with 1234 gives "Total: 1,234" in an English
+    ''' culture.
     ''' </summary>
     Default Public ReadOnly Property SynoloPsifodeltionWithCaption(caption As String) As String
         Get
-            Return String.Format(caption & "{0}", SynoloPsifodeltion.ToString("N0"))
+            Return String.Format("{0}{1}", caption, SynoloPsifodeltion.ToString("N0"))
 
         End Get
     End Property
@@ -153,7 +161,7 @@ Public Class clsStatistika
 
     Public ReadOnly Property EgyraWithCaption(caption As String) As String
         Get
-            Return String.Format(caption & "{0}", CType(StatistikaData.Egyra, Integer).ToString("N0"))
+            Return String.Format("{0}{1}", caption, CType(StatistikaData.Egyra, Integer).ToString("N0"))
 
         End Get
     End Property
@@ -161,7 +169,7 @@ Public Class clsStatistika
 
     Public ReadOnly Property AkyraWithCaption(caption As String) As String
         Get
-            Return String.Format(caption & "{0}", CType(StatistikaData.Akyra, Integer).ToString("N0"))
+            Return String.Format("{0}{1}", caption, CType(StatistikaData.Akyra, Integer).ToString("N0"))
 
         End Get
     End Property
@@ -169,7 +177,7 @@ Public Class clsStatistika
 
     Public ReadOnly Property LefkaWithCaption(caption As String) As String
         Get
-            Return String.Format(caption & "{0}", CType(StatistikaData.Lefka, Integer).ToString("N0"))
+            Return String.Format("{0}{1}", caption, CType(StatistikaData.Lefka, Integer).ToString("N0"))
 
         End Get
     End Property

@@ -72,6 +72,7 @@ Public Class clsYpopsifios
             If YpopsifiosData.Epwnymo = value Then Return
             YpopsifiosData.Epwnymo = value
             OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Epwnymo"))
+            OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("FullName"))
         End Set
     End Property
 
@@ -83,11 +84,12 @@ Public Class clsYpopsifios
             If YpopsifiosData.Onoma = value Then Return
             YpopsifiosData.Onoma = value
             OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Onoma"))
+            OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("FullName"))
         End Set
     End Property
 
     ''' <summary>
-    ''' Computed on each read; no change notice is raised for it when Epwnymo or Onoma change.
+    ''' Computed on each read; Epwnymo and Onoma raise its change notice.
     ''' </summary>
     Public ReadOnly Property FullName As String
         Get

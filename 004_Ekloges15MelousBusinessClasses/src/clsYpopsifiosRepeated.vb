@@ -92,6 +92,7 @@ Public Class clsYpopsifiosRepeated
             If YpopsifiosRepeatedData.Epwnymo <> value Then
                 YpopsifiosRepeatedData.Epwnymo = value
                 OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Epwnymo"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("FullName"))
             End If
         End Set
     End Property
@@ -104,12 +105,13 @@ Public Class clsYpopsifiosRepeated
             If YpopsifiosRepeatedData.Onoma <> value Then
                 YpopsifiosRepeatedData.Onoma = value
                 OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("Onoma"))
+                OnPropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs("FullName"))
             End If
         End Set
     End Property
 
     ''' <summary>
-    ''' Computed on each read; changing Epwnymo or Onoma raises no PropertyChanged for FullName.
+    ''' Computed on each read; changing Epwnymo or Onoma raises PropertyChanged for FullName too.
     ''' </summary>
     Public ReadOnly Property FullName As String
         Get
