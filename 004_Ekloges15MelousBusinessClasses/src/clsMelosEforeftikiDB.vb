@@ -81,8 +81,8 @@ Public Class clsMelosEforeftikiDB
 
     ''' <summary>
     ''' Returns the collected per-member error lines, which are empty when every statement
-    ''' succeeded. It also returns empty without touching the database when sxolikoEtosID is -1,
-    ''' and after a connection-level failure, which is reported in a message box instead.
+    ''' succeeded. It also returns empty without touching the database when sxolikoEtosID is -1.
+    ''' A connection-level failure is reported in a message box and its message is returned.
     ''' </summary>
     Public Shared Function SaveChanges(strConn As String, sxolikoEtosID As Long, obsMeliEforeftikiOfSxolikoEtos As ObservableCollection(Of clsMelosEforeftiki)) As String
         If sxolikoEtosID = -1 Then
@@ -99,9 +99,8 @@ Public Class clsMelosEforeftikiDB
                     ' Each statement runs on its own with no transaction begun, so a failure
                     ' on one member leaves earlier changes saved and the loop goes on.
                     For Each melosEforeftiki As clsMelosEforeftiki In obsMeliEforeftikiOfSxolikoEtos
-                        ' Members with a blank surname are skipped whatever their status,
-                        ' including pending deletions.
-                        If Not String.IsNullOrWhiteSpace(melosEforeftiki.Epwnymo) Then
+                        ' Members with a blank surname are skipped, except pending deletions.
+                        If melosEforeftiki.Status = clsMelosEforeftiki.StatusEnum.Deleted OrElse Not String.IsNullOrWhiteSpace(melosEforeftiki.Epwnymo) Then
                             ' Normal and AddedAndDeleted fall through without a statement.
                             Select Case melosEforeftiki.Status
                                 Case clsMelosEforeftiki.StatusEnum.Added
@@ -185,7 +184,7 @@ Public Class clsMelosEforeftikiDB
         Catch ex As Exception
             clsWindowsTools.SetNormalCursor()
             Xceed.Wpf.Toolkit.MessageBox.Show("Σφάλμα στην αποθήκευση των αλλαγών." & vbCrLf & ex.Message, "Αποθήκευση των στοιχείων των Μελών Εφορευτικής", MessageBoxButton.OK, MessageBoxImage.Information)
-            Return ""
+            Return "Σφάλμα στην αποθήκευση των αλλαγών." & vbCrLf & ex.Message
         End Try
     End Function
 

@@ -192,9 +192,9 @@ Public Class clsYpopsifiosDB
                     ' failure stay written, and a failure in one row does not stop the rows after
                     ' it.
                     For Each ypopsifios As clsYpopsifios In obsYpopsifioiOfSxolikoEtos
-                        ' A row with a blank surname is skipped whatever its status, so a Deleted
-                        ' row without a surname is not removed from the database.
-                        If Not String.IsNullOrWhiteSpace(ypopsifios.Epwnymo) Then
+                        ' A row with a blank surname is skipped unless it is Deleted, so a
+                        ' cleared surname does not keep a deleted row in the database.
+                        If ypopsifios.Status = clsYpopsifios.StatusEnum.Deleted OrElse Not String.IsNullOrWhiteSpace(ypopsifios.Epwnymo) Then
                             Select Case ypopsifios.Status
                                 Case clsYpopsifios.StatusEnum.Added
                                     sSQL = "INSERT INTO ΥΠΟΨΗΦΙΟΙ_ΠΡΩΤΗΣ (ΣΧΟΛΙΚΟ_ΕΤΟΣ_ID, ΑΡΙΘΜΟΣ_ΥΠΟΨΗΦΙΟΥ, ΕΠΩΝΥΜΟ, ΟΝΟΜΑ, ΤΜΗΜΑ) VALUES (?,?,?,?,?)"
@@ -296,9 +296,9 @@ Public Class clsYpopsifiosDB
         Catch ex As Exception
             clsWindowsTools.SetNormalCursor()
             MessageBox.Show("Σφάλμα στην αποθήκευση των αλλαγών." & vbCrLf & ex.Message, "Αποθήκευση των στοιχείων των Υποψηφίων", Windows.MessageBoxButton.OK, Windows.MessageBoxImage.Information)
-            ' An error outside the per-row Try also returns an empty string, after the message box
-            ' has been shown.
-            Return ""
+            ' An error outside the per-row Try returns its message after the message box has been
+            ' shown, so the caller does not take it for success.
+            Return "Σφάλμα στην αποθήκευση των αλλαγών." & vbCrLf & ex.Message
         End Try
     End Function
     '****************************************************************************************************
