@@ -163,6 +163,11 @@ Public Class clsKlirosiDB
 		Return (globalResults)
 	End Function
 
+	''' <summary>
+	''' One generator for every draw, so two draws in a row do not start from the same seed.
+	''' </summary>
+	Private Shared ReadOnly _rnd As New Random
+
 	Private Shared Function MakeKlirosiToList(ByRef listYpopsifioiForKlirosi As List(Of clsYpopsifiosRepeatedKlirosi), ByVal theseisGiaKlirosi As Integer) As Boolean
 		Dim Ok As Boolean
 
@@ -180,7 +185,7 @@ Public Class clsKlirosiDB
       Dim ypopsID As Long
 
       numOfYpopsifious = inWaitingYpopsifiousIDs.Count
-      rnd = New Random
+      rnd = _rnd
 
       ypopsID = -1
       ' If there are more places than candidates, the list runs empty, indexing it throws, and the

@@ -168,7 +168,7 @@ Public Class clsPsifoforosDB
 
         Try
             For j As Integer = 1 To plithosKodikoi Step 1
-                index = GetSecureRandom(rnd, 1, max)
+                index = GetSecureRandom(rnd, 0, max)
                 value = integers(index)
                 ' "0000" pads to four digits, so 7 becomes "0007", while 10000 keeps five
                 ' digits.
