@@ -92,11 +92,14 @@ Public Partial Class GeneralForm
     Private Sub DataGrid_AutoGeneratingColumn(ByVal sender As Object, e As DataGridAutoGeneratingColumnEventArgs)
         Dim dg As DataGrid = TryCast(sender, DataGrid)
         If dg.ItemsSource IsNot Nothing Then
-            ' The element class comes from the first generic argument; for example, List(Of
-            ' Address) gives "Address", which selects the service for permission checks.
-            Dim nestedClassName = dg.ItemsSource.GetType.GetGenericArguments(0).Name
+            ' The element class comes from an array's element type or the first generic argument;
+            ' for example, List(Of Address) gives "Address", which selects the service for
+            ' permission checks. A collection that names no class, or a class with no service,
+            ' leaves its columns unchecked.
+            Dim itemsType = dg.ItemsSource.GetType
+            Dim nestedClassName = If(itemsType.IsArray, itemsType.GetElementType.Name, If(itemsType.IsGenericType, itemsType.GetGenericArguments(0).Name, Nothing))
             Dim bizSvc As IBizService = _bizServiceFactory.GetItem(nestedClassName)
-            If Not bizSvc.CanReadProperty(e.PropertyName) Then e.Cancel = True
+            If bizSvc IsNot Nothing AndAlso Not bizSvc.CanReadProperty(e.PropertyName) Then e.Cancel = True
             ' Collections inside a nested row are dropped rather than shown as a further level.
             If Me.IsEnumerableNotString(e.PropertyType) Then e.Cancel = True
         End If

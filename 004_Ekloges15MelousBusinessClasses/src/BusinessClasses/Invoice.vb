@@ -347,16 +347,15 @@ Namespace Global.BusinessClasses
             Dim list As New List(Of Invoice)
             Dim invoice As Invoice
 
-            ' CDate parses the string with the current culture, so the resulting day and month
-            ' depend on the thread's culture settings.
-            invoice = New Invoice With {.CustomerId = 40, .CustomerName = "Sam Spade", .InvoiceDate = CDate("12/1/2009")}
+            ' A date literal is always month/day/year, whatever the thread's culture.
+            invoice = New Invoice With {.CustomerId = 40, .CustomerName = "Sam Spade", .InvoiceDate = #12/1/2009#}
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 11, .ProductName = "Rock", .Count = 2, .Cost = 0.75})
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 12, .ProductName = "Paper", .Count = 1, .Cost = 2.5})
             ' Line totals here are 1.5, 2.5 and 24.78.
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 13, .ProductName = "Scissors", .Count = 2, .Cost = 12.39})
             list.Add(invoice)
 
-            invoice = New Invoice With {.CustomerId = 41, .CustomerName = "Card Shark", .InvoiceDate = CDate("12/1/2009")}
+            invoice = New Invoice With {.CustomerId = 41, .CustomerName = "Card Shark", .InvoiceDate = #12/1/2009#}
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 11, .ProductName = "Heart", .Count = 2, .Cost = 35.62})
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 12, .ProductName = "Spade", .Count = 1, .Cost = 10.11})
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 13, .ProductName = "Club", .Count = 2, .Cost = 2.17})
@@ -365,7 +364,7 @@ Namespace Global.BusinessClasses
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 13, .ProductName = "Diamond", .Count = 2, .Cost = 21.02})
             list.Add(invoice)
 
-            invoice = New Invoice With {.CustomerId = 41, .CustomerName = "Sam Spade", .InvoiceDate = CDate("12/1/2009")}
+            invoice = New Invoice With {.CustomerId = 40, .CustomerName = "Sam Spade", .InvoiceDate = #12/1/2009#}
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 11, .ProductName = "Knife", .Count = 2, .Cost = 12.75})
             ' This single line's TotalCost is 1234.56, because its Count is 1.
             invoice.LineItems.Add(New InvoiceLineItem With {.ProductId = 12, .ProductName = "LivingRoom", .Count = 1, .Cost = 1234.56})
