@@ -118,25 +118,19 @@ Public Class clsApotelesmaRepeatedDB
                                 ' untied ones are carried into the repeat minutes.
                                 Dim listPraktikoFirstForAnapliromatikaNotIsobathmoi As List(Of clsPraktikoMelos) = listPraktikoFirst.Where(Function(praktMelos) (praktMelos.TyposMelous = 2) And (Not praktMelos.TeleytaiaThesiIsobathmos)).ToList()
                                 If result = 1 And (Not listApotelesmaRepeated Is Nothing) And (Not listPraktikoFirst Is Nothing) Then
-                                    Dim listPraktikoRepeatedNotKlirosi As New List(Of clsPraktikoMelos) 'Ενδεικτική
-                                    Dim listPraktikoRepeatedKlirosi As New List(Of clsPraktikoMelos) 'Rezerva
+                                    Dim listPraktikoRepeatedForTaktika As New List(Of clsPraktikoMelos) 'Ενδεικτική
+                                    Dim listPraktikoRepeatedForAnapliromatika As New List(Of clsPraktikoMelos) 'Rezerva
                                     '===================ΚΛΗΡΩΣΗ========================
-                                    Dim listYpopsfioiRepeatedKlirosi As New List(Of clsApotelesmaRepeated)
                                     Dim listTaktikaIsobathmia As New List(Of clsApotelesmaRepeated)
-                                    ' Arguments bind by position, not by name.
-                                    ' listYpopsfioiRepeatedKlirosi receives the ties among regular
-                                    ' members and listTaktikaIsobathmia receives the ties among
-                                    ' substitutes. listPraktikoRepeatedNotKlirosi receives the
-                                    ' regular rows of the minutes and listPraktikoRepeatedKlirosi
-                                    ' the substitute rows. SaveYpopsifioiRepeatedKlirosi writes
-                                    ' its first tie list as type 1 and its second as type 2, so
-                                    ' swapping either pair swaps the stored types.
+                                    Dim listAnapliromatikaIsobathmia As New List(Of clsApotelesmaRepeated)
+                                    ' SaveYpopsifioiRepeatedKlirosi writes the regular ties as
+                                    ' type 1 and the substitute ties as type 2.
                                     If ComputeTheseisInPraktikoRepeated(listApotelesmaRepeatedForTaktika, listApotelesmaRepeatedForAnapliromatika,
                                                                sxolikoEtosID,
                                                                listPraktikoFirstForTaktika, listPraktikoFirstForAnapliromatikaNotIsobathmoi,
-                                                               listPraktikoRepeatedNotKlirosi, listPraktikoRepeatedKlirosi,
-                                                               listYpopsfioiRepeatedKlirosi, listTaktikaIsobathmia) Then
-                                        Dim cntPraktikoMelos As Integer = listPraktikoRepeatedNotKlirosi.Count + listPraktikoRepeatedKlirosi.Count
+                                                               listPraktikoRepeatedForTaktika, listPraktikoRepeatedForAnapliromatika,
+                                                               listTaktikaIsobathmia, listAnapliromatikaIsobathmia) Then
+                                        Dim cntPraktikoMelos As Integer = listPraktikoRepeatedForTaktika.Count + listPraktikoRepeatedForAnapliromatika.Count
                                         ' One command per row. Regular rows use the first indexes
                                         ' and substitute rows continue after them, so the array
                                         ' must cover both lists.
@@ -152,12 +146,12 @@ Public Class clsApotelesmaRepeatedDB
                                         Dim transactionPraktiko As OleDbTransaction = conn.BeginTransaction()
                                         If SavePraktikoRepeatedFromApotelesma(conn, transactionPraktiko,
                                                                      cmdPraktikoRepeatedMelos, sxolikoEtosID,
-                                                                     listPraktikoRepeatedNotKlirosi, listPraktikoRepeatedKlirosi) Then
+                                                                     listPraktikoRepeatedForTaktika, listPraktikoRepeatedForAnapliromatika) Then
                                             ' A single candidate left in a tie list is no tie,
                                             ' so it goes to no draw.
-                                            If listYpopsfioiRepeatedKlirosi.Count = 1 Then listYpopsfioiRepeatedKlirosi.Clear()
                                             If listTaktikaIsobathmia.Count = 1 Then listTaktikaIsobathmia.Clear()
-                                            Dim cntYpopsifoiForKlirosi As Integer = listYpopsfioiRepeatedKlirosi.Count + listTaktikaIsobathmia.Count
+                                            If listAnapliromatikaIsobathmia.Count = 1 Then listAnapliromatikaIsobathmia.Clear()
+                                            Dim cntYpopsifoiForKlirosi As Integer = listTaktikaIsobathmia.Count + listAnapliromatikaIsobathmia.Count
                                             ' If any candidate is left for a draw, the draw status
                                             ' becomes Pending and the ballot is not marked
                                             ' completed. Only a result with nothing left for a
@@ -170,7 +164,7 @@ Public Class clsApotelesmaRepeatedDB
 
                                                 If SaveYpopsifioiRepeatedKlirosi(conn, transactionPraktiko,
                                                                         cmdYpopsifoiKlirosi, sxolikoEtosID,
-                                                                        listYpopsfioiRepeatedKlirosi, listTaktikaIsobathmia) Then
+                                                                        listTaktikaIsobathmia, listAnapliromatikaIsobathmia) Then
                                                     transactionPraktiko.Commit()
                                                     result = 0
                                                 Else
@@ -194,14 +188,14 @@ Public Class clsApotelesmaRepeatedDB
                                         For i = 0 To cntPraktikoMelos - 1
                                             cmdPraktikoRepeatedMelos(i).Dispose()
                                         Next
-                                        listPraktikoRepeatedNotKlirosi.Clear()
-                                        listPraktikoRepeatedNotKlirosi = Nothing
-                                        listPraktikoRepeatedKlirosi.Clear()
-                                        listPraktikoRepeatedKlirosi = Nothing
-                                        listYpopsfioiRepeatedKlirosi.Clear()
-                                        listYpopsfioiRepeatedKlirosi = Nothing
+                                        listPraktikoRepeatedForTaktika.Clear()
+                                        listPraktikoRepeatedForTaktika = Nothing
+                                        listPraktikoRepeatedForAnapliromatika.Clear()
+                                        listPraktikoRepeatedForAnapliromatika = Nothing
                                         listTaktikaIsobathmia.Clear()
                                         listTaktikaIsobathmia = Nothing
+                                        listAnapliromatikaIsobathmia.Clear()
+                                        listAnapliromatikaIsobathmia = Nothing
                                     End If
                                 End If
 
@@ -541,30 +535,29 @@ Public Class clsApotelesmaRepeatedDB
                                                     ByVal listAnapliromatikaIsobathmia As List(Of clsApotelesmaRepeated)) As Boolean
 
         Try
-            Dim CntEgyra As Integer = 0
-            Dim CntAkyra As Integer = 0
+            Dim cntTaktikaIsobathmoi As Integer = 0
+            Dim cntTaktikaNotIsobathmoi As Integer = 0
 
 
             Dim cntPraktikoFirstForTaktika As Integer = listPraktikoMelosFirstForTaktika.Count
             Dim cntApotelesmaRepeatedForTaktika As Integer = listApotelesmaRepeatedForTaktika.Count
 
-            ' CntAkyra and CntEgyra do not count ballots here. CntAkyra counts the first-ballot
-            ' regular members not tied for last place, which are kept with Proeleysi set to 1.
-            ' CntEgyra counts the tied ones, which are left out.
+            ' The first-ballot regular members not tied for last place are kept; the tied ones are
+            ' left out.
             For Each praktikoMelos In listPraktikoMelosFirstForTaktika
                 If (Not praktikoMelos.TeleytaiaThesiIsobathmos) Then 'προφανώς stepped
                     praktikoMelos.Proeleysi = 1
                     listPraktikoMelosRepeatedForTaktika.Add(praktikoMelos)
-                    CntAkyra += 1
+                    cntTaktikaNotIsobathmoi += 1
                 Else
-                    CntEgyra += 1
+                    cntTaktikaIsobathmoi += 1
                 End If
             Next
 
             ' Repeat candidates are numbered after the kept members. Example: with 12 kept members
             ' and repeat candidates on 40, 40, 35 and 35 votes, the positions are 13, 14, 15 and
             ' 16. The two on 35 straddle position 15, so both stay regular and both go to a draw.
-            Dim theseiStoPraktikoTaktikas As Integer = CntAkyra
+            Dim theseiStoPraktikoTaktikas As Integer = cntTaktikaNotIsobathmoi
             Dim prevSynoloPsifonForTaktika As Integer = -1
             Dim newTypos As Byte = 1
             Dim prevTypos As Byte = 1
