@@ -332,16 +332,14 @@ Public Class clsPraktikoMelosDB
 #Region "Set additional PraktikoRepeated"
     Private Shared Sub SetPraktikoRepeatedMelosObject(ByRef listPraktikoRepeatedOfSxolikoEtos As List(Of clsPraktikoMelos), ByRef reader As OleDbDataReader)
 
-        ' Despite its name, this holds the candidate ID of the repeat-round row, and it is matched
-        ' against YpopsifiosID.
-        Dim sxolikoEtosID As Long = clsDataTools.GetDBValueLong(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ__ΥΠΟΨΗΦΙΟΣ_ΠΡΩΤΗΣ_ID"))
+        Dim ypopsifiosID As Long = clsDataTools.GetDBValueLong(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ__ΥΠΟΨΗΦΙΟΣ_ΠΡΩΤΗΣ_ID"))
         Dim thesiFromRepeated As Integer = clsDataTools.GetDBValueInteger(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ__ΘΕΣΗ"))
         Dim typosMelousFromRepeated As Byte = clsDataTools.GetDBValueByte(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ__ΤΥΠΟΣ"))
         Dim arithmosPsifonFromRepeated As Integer = clsDataTools.GetDBValueInteger(reader("ΑΠΟΤΕΛΕΣΜΑ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ__ΑΡΙΘΜΟΣ_ΨΗΦΩΝ"))
         Dim teleytaiaThesiIsobathmos As Boolean = clsDataTools.GetDBValueBoolean(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ__ΤΕΛΕΥΤΑΙΑ_ΘΕΣΗ_ΙΣΟΒΑΘΜΟΣ"))
 
         'Ψάξε και βρες το συγκεκριμένο *member* της συστοιχίας
-        Dim praktikoMelos As clsPraktikoMelos = listPraktikoRepeatedOfSxolikoEtos.Where(Function(praktMelos) praktMelos.YpopsifiosID = sxolikoEtosID).SingleOrDefault
+        Dim praktikoMelos As clsPraktikoMelos = listPraktikoRepeatedOfSxolikoEtos.Where(Function(praktMelos) praktMelos.YpopsifiosID = ypopsifiosID).SingleOrDefault
         If praktikoMelos IsNot Nothing Then
             With praktikoMelos
                 .ThesiStoPraktiko = thesiFromRepeated
@@ -357,9 +355,7 @@ Public Class clsPraktikoMelosDB
 #Region "Set additional PraktikoKlirosi"
     Private Shared Sub SetPraktikoKlirosiMelosObject(ByRef listPraktikoRepeatedOfSxolikoEtos As List(Of clsPraktikoMelos), ByRef reader As OleDbDataReader)
 
-        ' Despite its name, this holds the candidate ID of the drawing row, and it is matched
-        ' against YpopsifiosID.
-        Dim sxolikoEtosID As Long = clsDataTools.GetDBValueLong(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΚΛΗΡΩΣΗ__ΥΠΟΨΗΦΙΟΣ_ΠΡΩΤΗΣ_ID"))
+        Dim ypopsifiosID As Long = clsDataTools.GetDBValueLong(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΚΛΗΡΩΣΗ__ΥΠΟΨΗΦΙΟΣ_ΠΡΩΤΗΣ_ID"))
         Dim thesiFromRepeated As Integer = clsDataTools.GetDBValueInteger(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΚΛΗΡΩΣΗ__ΘΕΣΗ"))
         Dim typosMelousFromRepeated As Byte = clsDataTools.GetDBValueByte(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΚΛΗΡΩΣΗ__ΤΥΠΟΣ"))
         Dim arithmosPsifonFromRepeated As Integer = clsDataTools.GetDBValueInteger(reader("ΑΠΟΤΕΛΕΣΜΑ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ__ΑΡΙΘΜΟΣ_ΨΗΦΩΝ"))
@@ -369,7 +365,7 @@ Public Class clsPraktikoMelosDB
         Dim proeleysi As Byte = clsDataTools.GetDBValueByte(reader("ΠΡΑΚΤΙΚΟ_ΕΦΟΡΕΥΤΙΚΗΣ_ΚΛΗΡΩΣΗ__ΠΡΟΕΛΕΥΣΗ"))
 
         'Ψάξε και βρες το συγκεκριμένο *member* της συστοιχίας
-        Dim praktikoMelos As clsPraktikoMelos = listPraktikoRepeatedOfSxolikoEtos.Where(Function(praktMelos) praktMelos.YpopsifiosID = sxolikoEtosID).SingleOrDefault
+        Dim praktikoMelos As clsPraktikoMelos = listPraktikoRepeatedOfSxolikoEtos.Where(Function(praktMelos) praktMelos.YpopsifiosID = ypopsifiosID).SingleOrDefault
         If praktikoMelos IsNot Nothing Then
             With praktikoMelos
                 .ThesiStoPraktiko = thesiFromRepeated

@@ -243,7 +243,7 @@ Public Class clsYpopsifiosRepeatedDB
                     cmd.Parameters.AddWithValue("ΥΠΟΨΗΦΙΟΙ_ΕΠΑΝΑΛΗΠΤΙΚΗΣ.ΤΥΠΟΣ", typosYpopsifiouRepeated)
 
                     ' Executing
-                    Dim arithmoiYpopsifionIDsList As New List(Of Integer)
+                    Dim arithmoiYpopsifionList As New List(Of Integer)
 
                     Dim dataReader As OleDbDataReader
 
@@ -251,12 +251,12 @@ Public Class clsYpopsifiosRepeatedDB
                     If cnn.State = ConnectionState.Open Then
                         dataReader = cmd.ExecuteReader
                         While dataReader.Read
-                            arithmoiYpopsifionIDsList.Add(clsDataTools.GetDBValueInteger(dataReader("ΥΠΟΨΗΦΙΟΙ_ΠΡΩΤΗΣ__ΑΡΙΘΜΟΣ_ΥΠΟΨΗΦΙΟΥ")))
+                            arithmoiYpopsifionList.Add(clsDataTools.GetDBValueInteger(dataReader("ΥΠΟΨΗΦΙΟΙ_ΠΡΩΤΗΣ__ΑΡΙΘΜΟΣ_ΥΠΟΨΗΦΙΟΥ")))
                         End While
                         dataReader.Close()
                         cnn.Close()
                     End If
-                    Return arithmoiYpopsifionIDsList
+                    Return arithmoiYpopsifionList
                 End Using
             End Using
 
