@@ -11,7 +11,7 @@ Partial Public Class clsApotelesmaDB
     ''' starts at 2, becomes 1 once the first-round transaction commits, becomes 0 once the
     ''' praktiko transaction commits, and goes back to 1 if the praktiko transaction rolls back.
     ''' Precondition: ypopsifioiIDs(i) is the ID of the candidate numbered i + 1, because votes
-    ''' for number n are counted in odp(n - 1) and SaveApotelesmaFirst pairs the two arrays by
+    ''' for number n are counted in psifoi(n - 1) and SaveApotelesmaFirst pairs the two arrays by
     ''' index.
     ''' </summary>
     Public Shared Function ComputeApotelesmaPsifoforiaFirst(ByVal strConn As String, ByVal sxolikoEtosID As Long, ByVal ypopsifioiIDs As Long()) As Byte
@@ -19,7 +19,7 @@ Partial Public Class clsApotelesmaDB
         Dim retVal As Byte = 2 ' Den ekane tipota
 
         Try
-            Dim odp() As Integer
+            Dim psifoi() As Integer
             Dim egyra As Integer
             Dim akyra As Integer
             Dim leyka As Integer
@@ -45,26 +45,26 @@ Partial Public Class clsApotelesmaDB
             Dim cmdStatistikaFirst As OleDbCommand
             Dim transactionPraktiko As OleDbTransaction
 
-            ' One result per candidate ID. For example, 20 IDs give 20, and ReDim odp(20)
+            ' One result per candidate ID. For example, 20 IDs give 20, and ReDim psifoi(20)
             ' then gives 21 slots, 0 to 20, of which 0 to 19 are counted.
             arithmosApotelesmaton = ypopsifioiIDs.Length
             synolo = 0
             egyra = 0
             akyra = 0
             leyka = 0
-            ReDim odp(arithmosApotelesmaton)
+            ReDim psifoi(arithmosApotelesmaton)
             For i = 0 To arithmosApotelesmaton - 1
                 ' Ta arxikopoio se 0, 8a ginei metrisi apo ta psifodeltia Protis.
-                odp(i) = 0
+                psifoi(i) = 0
             Next i
 
             Using conn As New OleDbConnection(strConn)
                 conn.Open()
                 If conn.State = ConnectionState.Open Then
                     ' The ballots are read on this connection before any transaction is begun.
-                    ' Every counter and odp entry is added to, not set, so they must start at
+                    ' Every counter and psifoi entry is added to, not set, so they must start at
                     ' zero. On False nothing below runs and nothing is deleted.
-                    If GetPsifodeltiaAndCountApotelesmaFirst(conn, sxolikoEtosID, synolo, egyra, akyra, leyka, odp) Then
+                    If GetPsifodeltiaAndCountApotelesmaFirst(conn, sxolikoEtosID, synolo, egyra, akyra, leyka, psifoi) Then
 
                         ' The first transaction makes the deletes, the statistics row and the
                         ' vote rows succeed or fail together, so a rollback brings back the
@@ -101,7 +101,7 @@ Partial Public Class clsApotelesmaDB
                                     cmdApotelesmaFirst(i) = conn.CreateCommand()
                                 Next i
                                 ' Call sub-save to grapsi
-                                If SaveApotelesmaFirst(conn, transaction, cmdApotelesmaFirst, sxolikoEtosID, ypopsifioiIDs, odp) Then
+                                If SaveApotelesmaFirst(conn, transaction, cmdApotelesmaFirst, sxolikoEtosID, ypopsifioiIDs, psifoi) Then
 
                                     ' From here the votes stay stored even if every praktiko
                                     ' step below fails.
@@ -612,13 +612,13 @@ Partial Public Class clsApotelesmaDB
     ''' </summary>
     Private Shared Function ComputeTheseisInPraktiko(ByRef listApotelesmaOfSxolikoEtos As List(Of clsApotelesma), ByVal sxolikoEtosID As Long, ByRef listTaktika As List(Of clsPraktikoMelos), ByRef listAnapliromatika As List(Of clsPraktikoMelos), ByRef listTaktikaIsobathmia As List(Of clsApotelesma), listAnapliromatikaIsobathmia As List(Of clsApotelesma)) As Boolean
         Dim apotelesmaMelos As clsApotelesma
-        Dim iFailCounter, thesiStoPraktiko, arithmosTaktikonMelon, arithmosAnaplirwmatikonMelon, arithmosTaktikonIsobathmon, arithmosAnaplirwmatikonIsobathmon, i, j, k, ii As Integer
+        Dim prevArithmosPsifon, thesiStoPraktiko, arithmosTaktikonMelon, arithmosAnaplirwmatikonMelon, arithmosTaktikonIsobathmon, arithmosAnaplirwmatikonIsobathmon, i, j, k, ii As Integer
         Dim typosMelous As Byte
 
         Try
             thesiStoPraktiko = 0 ' arxikopoiisi
             ' -1 never equals a vote count, so the first row always starts a new group.
-            iFailCounter = -1
+            prevArithmosPsifon = -1
             typosMelous = 1 ' Arxika einai taktiko melos kai meta allazei se anaplirwmatiko
 
             For Each apotelesmaMelos In listApotelesmaOfSxolikoEtos
@@ -629,7 +629,7 @@ Partial Public Class clsApotelesmaDB
                 ' Same votes as the previous row: it joins that group and type without any
                 ' position check. For example, 25 candidates all with 0 votes all become
                 ' taktika.
-                If iFailCounter = apotelesmaMelos.ArithmosPsifon Then
+                If prevArithmosPsifon = apotelesmaMelos.ArithmosPsifon Then
                     ' Add sto Praktiko analoga me ton typo tou melous kai sto isobathmo gia tin Epanaliptiki
                     If typosMelous = 1 Then
                         ' Add ton pragmatiko taktiko sto praktiko
@@ -643,7 +643,7 @@ Partial Public Class clsApotelesmaDB
                 Else
 
                     ' Allakse Psifous.
-                    iFailCounter = apotelesmaMelos.ArithmosPsifon
+                    prevArithmosPsifon = apotelesmaMelos.ArithmosPsifon
 
                     ' A new vote count within the first 15 starts a new group; the earlier
                     ' group lies wholly inside the taktika and needs no runoff.

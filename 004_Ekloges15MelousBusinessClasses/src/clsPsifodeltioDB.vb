@@ -33,10 +33,10 @@ Public Class clsPsifodeltioDB
 
                         If rd.Read Then
 
-                            Dim ch As New clsPsifodeltio
-                            clsPsifodeltioDB.SetPsifodeltioObject(ch, rd)
+                            Dim psifodeltio As New clsPsifodeltio
+                            clsPsifodeltioDB.SetPsifodeltioObject(psifodeltio, rd)
 
-                            Return ch
+                            Return psifodeltio
 
                         Else
                             Return Nothing

@@ -879,12 +879,12 @@ Public Class clsSxolikoEtosDB
     ''' order.
     ''' </summary>
     Public Shared Function GetStatusKlirosiList() As List(Of String)
-        Dim statusPsifoforiaList As New List(Of String)
-        statusPsifoforiaList.AddRange(New String() {"Δεν απαιτείται", _
+        Dim statusKlirosiList As New List(Of String)
+        statusKlirosiList.AddRange(New String() {"Δεν απαιτείται", _
                                                     "Εκκρεμής", _
                                                     "Ολοκληρώθηκε", _
                                                     "Κλειδωμένη"})
-        Return statusPsifoforiaList
+        Return statusKlirosiList
     End Function
 
     ''' <summary>
