@@ -546,7 +546,7 @@ Public Class clsApotelesmaRepeatedDB
             ' left out.
             For Each praktikoMelos In listPraktikoMelosFirstForTaktika
                 If (Not praktikoMelos.TeleytaiaThesiIsobathmos) Then 'προφανώς stepped
-                    praktikoMelos.Proeleysi = 1
+                    praktikoMelos.Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_MONIMOS
                     listPraktikoMelosRepeatedForTaktika.Add(praktikoMelos)
                     cntTaktikaNotIsobathmoi += 1
                 Else
@@ -587,7 +587,7 @@ Public Class clsApotelesmaRepeatedDB
                     Else
                         ' A new count starting exactly at position 16 means the cutoff fell
                         ' between two groups, so no regular tie remains. From here on every
-                        ' further candidate, tied or not, becomes a substitute with Proeleysi 2.
+                        ' further candidate, tied or not, becomes an APPOINTED substitute.
                         If theseiStoPraktikoTaktikas = 16 Then
                             listTaktikaIsobathmia.Clear()
                         End If
@@ -602,7 +602,7 @@ Public Class clsApotelesmaRepeatedDB
             For Each praktikoMelos In listPraktikoMelosFirstForAnapliromatikaNotIsobathmoi
                 theseiStoPraktikoTaktikas += 1
                 praktikoMelos.ThesiStoPraktiko = theseiStoPraktikoTaktikas
-                praktikoMelos.Proeleysi = 1
+                praktikoMelos.Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_MONIMOS
                 listPraktikoMelosRepeatedForAnapliromatika.Add(praktikoMelos)
             Next
 
@@ -677,9 +677,9 @@ Public Class clsApotelesmaRepeatedDB
             .YpopsifiosID = apotelesmaMelosRepeated.YpopsifiosID
             .ThesiStoPraktiko = thesiStoPraktiko
             .TyposMelous = typosMelous
-            ' Proeleysi 2 marks a row taken from the repeat-ballot result. Rows carried over from
-            ' the first-ballot minutes have 1.
-            .Proeleysi = 2
+            ' A row taken from the repeat-ballot result is APPOINTED. Rows carried over from the
+            ' first-ballot minutes are MONIMOS.
+            .Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_APPOINTED
         End With
 
         Return praktikoMelosRepeated

@@ -24,7 +24,7 @@ Public Class clsPraktikoMelos
                                                               .TeleytaiaThesiIsobathmos = False, _
                                                               .TyposMelous = 0, _
                                                               .TyposMelousArxika = 0, _
-                                                              .Proeleysi = 1, _
+                                                              .Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_MONIMOS, _
                                                               .Status = StatusEnum.Added _
                                                          }
     End Sub

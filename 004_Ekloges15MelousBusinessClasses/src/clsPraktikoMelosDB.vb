@@ -126,10 +126,10 @@ Public Class clsPraktikoMelosDB
                         listPraktikoMelosOfSxolikoEtos.RemoveAll(Function(praktMelos) praktMelos.ThesiStoPraktiko = 9999)
 
                         For Each praktikoMelos As clsPraktikoMelos In listPraktikoMelosOfSxolikoEtos
-                            ' Members the repeat round did not touch still have Proeleysi 1 and an
+                            ' Members the repeat round did not touch are still MONIMOS with an
                             ' unchanged type, so all of them get TyposMelousArxika 0 here. Updated
                             ' members keep their first-round type.
-                            If praktikoMelos.TyposMelous = praktikoMelos.TyposMelousArxika And praktikoMelos.Proeleysi = 1 Then
+                            If praktikoMelos.TyposMelous = praktikoMelos.TyposMelousArxika And praktikoMelos.Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_MONIMOS Then
                                 praktikoMelos.TyposMelousArxika = 0
                             End If
                         Next
@@ -209,9 +209,9 @@ Public Class clsPraktikoMelosDB
 
                         For Each praktikoMelos As clsPraktikoMelos In listPraktikoMelosOfSxolikoEtos
                             ' Here Proeleysi also comes from the drawing row. A drawing member
-                            ' marked 1 with an unchanged type gets TyposMelousArxika 0, as do
+                            ' marked MONIMOS with an unchanged type gets TyposMelousArxika 0, as do
                             ' members absent from the drawing.
-                            If praktikoMelos.TyposMelous = praktikoMelos.TyposMelousArxika And praktikoMelos.Proeleysi = 1 Then
+                            If praktikoMelos.TyposMelous = praktikoMelos.TyposMelousArxika And praktikoMelos.Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_MONIMOS Then
                                 praktikoMelos.TyposMelousArxika = 0
                             End If
                         Next
@@ -320,9 +320,9 @@ Public Class clsPraktikoMelosDB
             ' TyposMelousArxika keeps the first-round type, so later steps can tell whether the
             ' repeat round or the drawing changed it.
             .TyposMelousArxika = .TyposMelous
-            ' Proeleysi 1 marks a first-round member. The repeat round sets 2 and the drawing sets
+            ' A first-round member is MONIMOS. The repeat round sets APPOINTED and the drawing sets
             ' its own value.
-            .Proeleysi = 1
+            .Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_MONIMOS
             .TeleytaiaThesiIsobathmos = clsDataTools.GetDBValueBoolean(reader("ΠΡΑΚΤΙΚΟ__ΤΕΛΕΥΤΑΙΑ_ΘΕΣΗ_ΙΣΟΒΑΘΜΟΣ"))
             .Status = clsPraktikoMelos.StatusEnum.Normal
         End With
@@ -346,7 +346,7 @@ Public Class clsPraktikoMelosDB
                 .TyposMelous = typosMelousFromRepeated
                 .ArithmosPsifonRepeated = arithmosPsifonFromRepeated
                 .TeleytaiaThesiIsobathmos = teleytaiaThesiIsobathmos
-                .Proeleysi = 2
+                .Proeleysi = clsYpopsifiosRepeatedKlirosi.ProeleysiEnum.CATEGORY_APPOINTED
             End With
         End If
     End Sub
@@ -372,7 +372,7 @@ Public Class clsPraktikoMelosDB
                 .TyposMelous = typosMelousFromRepeated
                 .ArithmosPsifonRepeated = arithmosPsifonFromRepeated
                 .TeleytaiaThesiIsobathmos = teleytaiaThesiIsobathmos
-                ' Proeleysi is taken from the drawing row instead of a fixed 2.
+                ' Proeleysi is taken from the drawing row instead of a fixed APPOINTED.
                 .Proeleysi = proeleysi
             End With
         End If
