@@ -192,13 +192,13 @@ Public Class clsApotelesmaInProgressDB
                                 .ArithmosPsifon = nbrPsifwnYpopsifiou(iCounter1)
                                 ' The guard yields 0.0 instead of NaN when the total is zero.
                                 ' Example: 30 votes out of 120 gives 0.25.
-                                .PosostoPsifon = If(statistika.SynoloPsifodeltion > 0, CDbl(.ArithmosPsifon) / CDbl(statistika.SynoloPsifodeltion), 0.0)
+                                .PosostoPsifon = If(statistika.SynoloPsifodeltion > 0, .ArithmosPsifon / statistika.SynoloPsifodeltion, 0.0)
                             End With
                         Next
 
                         ' OrderByDescending is a stable sort, so candidates with equal votes keep
                         ' their order from the input list.
-                        Dim sortedListYpopsifioiForApotelesmaInProgressByAA As List(Of clsApotelesmaInProgress) = listYpopsifioiForApotelesmaInProgress.OrderByDescending(Function(ypops As clsApotelesmaInProgress) ypops.ArithmosPsifon).Select(Function(ypops) ypops).ToList
+                        Dim sortedListYpopsifioiForApotelesmaInProgressByAA As List(Of clsApotelesmaInProgress) = listYpopsifioiForApotelesmaInProgress.OrderByDescending(Function(ypops As clsApotelesmaInProgress) ypops.ArithmosPsifon).ToList
                         Dim iCounter2 As Integer = 0
                         For Each ypops In sortedListYpopsifioiForApotelesmaInProgressByAA
                             iCounter2 += 1
@@ -210,7 +210,7 @@ Public Class clsApotelesmaInProgressDB
                         ' The result holds the same objects as the input list, so AA and the
                         ' shares are visible through both. A limit of zero or less gives an empty
                         ' list.
-                        newListYpopsifioiForApotelesmaInProgressSortedByAAandFiltered = sortedListYpopsifioiForApotelesmaInProgressByAA.OrderBy(Function(ypops As clsApotelesmaInProgress) ypops.AA).Where(Function(ypops As clsApotelesmaInProgress) (ypops.AA <= nbrYpopsifioiToShow)).Select(Function(ypops) ypops).ToList
+                        newListYpopsifioiForApotelesmaInProgressSortedByAAandFiltered = sortedListYpopsifioiForApotelesmaInProgressByAA.OrderBy(Function(ypops As clsApotelesmaInProgress) ypops.AA).Where(Function(ypops As clsApotelesmaInProgress) (ypops.AA <= nbrYpopsifioiToShow)).ToList
 
                         Return True
                     End Using

@@ -139,7 +139,7 @@ Public Class clsApotelesmaRepeatedInProgressDB
                                 ' The zero guard gives 0.0 instead of dividing by zero. The share
                                 ' is a fraction, not a percentage: 25 votes with
                                 ' SynoloPsifodeltion 200 gives 0.125.
-                                .PosostoPsifon = If(statistika.SynoloPsifodeltion > 0, CDbl(.ArithmosPsifon) / statistika.SynoloPsifodeltion, 0.0)
+                                .PosostoPsifon = If(statistika.SynoloPsifodeltion > 0, .ArithmosPsifon / statistika.SynoloPsifodeltion, 0.0)
                             End With
                         Next
 
@@ -149,7 +149,7 @@ Public Class clsApotelesmaRepeatedInProgressDB
                             indexYpopsRepeated += 1
                             With ypops
                                 .ArithmosPsifon = arrayArithmosPsifonAnapliromatikonRepeated(indexYpopsRepeated)
-                                .PosostoPsifon = If(statistika.SynoloPsifodeltion > 0, CDbl(.ArithmosPsifon) / statistika.SynoloPsifodeltion, 0.0)
+                                .PosostoPsifon = If(statistika.SynoloPsifodeltion > 0, .ArithmosPsifon / statistika.SynoloPsifodeltion, 0.0)
                             End With
                         Next
 
@@ -157,7 +157,7 @@ Public Class clsApotelesmaRepeatedInProgressDB
                         ' and receive consecutive AA numbers in that order. With 3 to show and
                         ' votes 10, 8, 8, 8, only the first two of the 8-vote candidates are
                         ' returned.
-                        Dim newListYpopsifioiRepeatedForTaktikaForApotelesmaRepeatedInProgress As List(Of clsApotelesmaInProgress) = listYpopsifioiRepeatedForTaktikaForApotelesmaRepeatedInProgress.OrderByDescending(Function(ypops) ypops.ArithmosPsifon).Select(Function(ypops) ypops).ToList()
+                        Dim newListYpopsifioiRepeatedForTaktikaForApotelesmaRepeatedInProgress As List(Of clsApotelesmaInProgress) = listYpopsifioiRepeatedForTaktikaForApotelesmaRepeatedInProgress.OrderByDescending(Function(ypops) ypops.ArithmosPsifon).ToList()
 
                         Dim indexYpopsAA As Integer = 0
 
@@ -169,9 +169,9 @@ Public Class clsApotelesmaRepeatedInProgressDB
                         Next
 
                         ' A show count of zero or less returns an empty list.
-                        newListYpopsifioiRepeatedForTaktikaForApotelesmaRepeatedInProgressSortedByAAandFiltered = newListYpopsifioiRepeatedForTaktikaForApotelesmaRepeatedInProgress.OrderBy(Function(ypops) ypops.AA).Where(Function(ypops) ypops.AA <= nbrYpopsifioiRepeatedToShow).Select(Function(ypops) ypops).ToList()
+                        newListYpopsifioiRepeatedForTaktikaForApotelesmaRepeatedInProgressSortedByAAandFiltered = newListYpopsifioiRepeatedForTaktikaForApotelesmaRepeatedInProgress.OrderBy(Function(ypops) ypops.AA).Where(Function(ypops) ypops.AA <= nbrYpopsifioiRepeatedToShow).ToList()
 
-                        Dim newListYpopsifioiRepeatedForAnapliromatikaForApotelesmaRepeatedInProgress As List(Of clsApotelesmaInProgress) = listYpopsifioiRepeatedForAnapliromatikaForApotelesmaRepeatedInProgress.OrderByDescending(Function(ypops) ypops.ArithmosPsifon).Select(Function(ypops) ypops).ToList()
+                        Dim newListYpopsifioiRepeatedForAnapliromatikaForApotelesmaRepeatedInProgress As List(Of clsApotelesmaInProgress) = listYpopsifioiRepeatedForAnapliromatikaForApotelesmaRepeatedInProgress.OrderByDescending(Function(ypops) ypops.ArithmosPsifon).ToList()
 
                         indexYpopsAA = 0
 
@@ -182,7 +182,7 @@ Public Class clsApotelesmaRepeatedInProgressDB
                             End With
                         Next
 
-                        newListYpopsifioiRepeatedForAnapliromatikaForApotelesmaRepeatedInProgressSortedByAAandFiltered = newListYpopsifioiRepeatedForAnapliromatikaForApotelesmaRepeatedInProgress.OrderBy(Function(ypops) ypops.AA).Where(Function(ypops) ypops.AA <= nbrYpopsifioiRepeatedToShow).Select(Function(ypops) ypops).ToList()
+                        newListYpopsifioiRepeatedForAnapliromatikaForApotelesmaRepeatedInProgressSortedByAAandFiltered = newListYpopsifioiRepeatedForAnapliromatikaForApotelesmaRepeatedInProgress.OrderBy(Function(ypops) ypops.AA).Where(Function(ypops) ypops.AA <= nbrYpopsifioiRepeatedToShow).ToList()
 
                     End Using
 

@@ -120,7 +120,7 @@ Public Class clsStatistika
     ''' </summary>
     Public ReadOnly Property EgyraPososto As String
         Get
-            Return CType(If(SynoloPsifodeltion > 0, CType(Egyra, Double) / CType(SynoloPsifodeltion, Double), 0), Single).ToString("P2")
+            Return CType(If(SynoloPsifodeltion > 0, Egyra / SynoloPsifodeltion, 0), Single).ToString("P2")
 
         End Get
     End Property
@@ -128,7 +128,7 @@ Public Class clsStatistika
 
     Public ReadOnly Property AkyraPososto As String
         Get
-            Return CType(If(SynoloPsifodeltion > 0, CType(Akyra, Double) / CType(SynoloPsifodeltion, Double), 0), Single).ToString("P2")
+            Return CType(If(SynoloPsifodeltion > 0, Akyra / SynoloPsifodeltion, 0), Single).ToString("P2")
 
         End Get
     End Property
@@ -140,7 +140,7 @@ Public Class clsStatistika
     ''' </summary>
     Public ReadOnly Property LefkaPososto As String
         Get
-            Return CType(If(SynoloPsifodeltion > 0, CType(Lefka, Double) / CType(SynoloPsifodeltion, Double), 0), Single).ToString("P2")
+            Return CType(If(SynoloPsifodeltion > 0, Lefka / SynoloPsifodeltion, 0), Single).ToString("P2")
 
         End Get
     End Property
@@ -161,7 +161,7 @@ Public Class clsStatistika
 
     Public ReadOnly Property EgyraWithCaption(caption As String) As String
         Get
-            Return String.Format("{0}{1}", caption, CType(StatistikaData.Egyra, Integer).ToString("N0"))
+            Return String.Format("{0}{1}", caption, StatistikaData.Egyra.ToString("N0"))
 
         End Get
     End Property
@@ -169,7 +169,7 @@ Public Class clsStatistika
 
     Public ReadOnly Property AkyraWithCaption(caption As String) As String
         Get
-            Return String.Format("{0}{1}", caption, CType(StatistikaData.Akyra, Integer).ToString("N0"))
+            Return String.Format("{0}{1}", caption, StatistikaData.Akyra.ToString("N0"))
 
         End Get
     End Property
@@ -177,7 +177,7 @@ Public Class clsStatistika
 
     Public ReadOnly Property LefkaWithCaption(caption As String) As String
         Get
-            Return String.Format("{0}{1}", caption, CType(StatistikaData.Lefka, Integer).ToString("N0"))
+            Return String.Format("{0}{1}", caption, StatistikaData.Lefka.ToString("N0"))
 
         End Get
     End Property
