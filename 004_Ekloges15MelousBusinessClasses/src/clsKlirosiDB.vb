@@ -180,12 +180,10 @@ Public Class clsKlirosiDB
       Dim inWaitingYpopsifiousIDs As List(Of Long) = (From ypops In listYpopsifioiForKlirosi
                                                       Select ypops.YpopsifiosID).ToList
       Dim numOfYpopsifious, newIndexOfYpops As Integer
-      Dim rnd As Random
       Dim indexYpopsToKlirosei As Integer
       Dim ypopsID As Long
 
       numOfYpopsifious = inWaitingYpopsifiousIDs.Count
-      rnd = _rnd
 
       ypopsID = -1
       ' If there are more places than candidates, the list runs empty, indexing it throws, and the
@@ -194,7 +192,7 @@ Public Class clsKlirosiDB
         ' Next(0, n) returns 0 to n-1, and each drawn ID is removed, so no one is drawn twice.
         ' With 5 tied candidates and 2 places, the first pick is from 0..4 and the second from
         ' 0..3.
-        indexYpopsToKlirosei = rnd.Next(0, numOfYpopsifious)
+        indexYpopsToKlirosei = _rnd.Next(0, numOfYpopsifious)
         ypopsID = inWaitingYpopsifiousIDs(indexYpopsToKlirosei)
         newIndexOfYpops = listYpopsifioiForKlirosi.FindIndex(Function(ypops As clsYpopsifiosRepeatedKlirosi) ypops.YpopsifiosID = ypopsID)
         listYpopsifioiForKlirosi(newIndexOfYpops).Klirothike = -1
@@ -238,15 +236,15 @@ Public Class clsKlirosiDB
 
 	Private Shared Function SaveApotelesmaKlirosi(ByRef conn As OleDbConnection, ByRef transaction As OleDbTransaction, ByVal sxolikoEtosID As Long, ByRef listYpopsifioiRepeatedKlirosiForTaktika As List(Of clsYpopsifiosRepeatedKlirosi), ByRef listYpopsifioiRepeateadKlirosiForAnapliromatika As List(Of clsYpopsifiosRepeatedKlirosi), ByRef cmdYpopsifioiApotelesmaKlirosiForTaktika() As OleDbCommand, ByRef cmdYpopsifioiApotelesmaKlirosiForAnapliromatika() As OleDbCommand, ByVal hasTaktika As Boolean, ByVal hasAnapliromatika As Boolean) As Boolean
 		Dim Ok As Boolean
-		Dim numOfYpopsifiour, numOfYpopsifioiAnapliromatiko As Integer
+		Dim numOfYpopsifioi, numOfYpopsifioiAnapliromatiko As Integer
 
 		Try
 			' The list is read only when its flag is True, and If() does not evaluate the other
 			' branch.
-			numOfYpopsifiour = If(hasTaktika, listYpopsifioiRepeatedKlirosiForTaktika.Count, 0)
+			numOfYpopsifioi = If(hasTaktika, listYpopsifioiRepeatedKlirosiForTaktika.Count, 0)
 			numOfYpopsifioiAnapliromatiko = If(hasAnapliromatika, listYpopsifioiRepeateadKlirosiForAnapliromatika.Count, 0)
 
-			For i As Integer = 0 To (numOfYpopsifiour - 1)
+			For i As Integer = 0 To (numOfYpopsifioi - 1)
 				' OLE DB binds "?" placeholders by position, not by name, so the AddWithValue
 				' calls must stay in the same order as the placeholders in the UPDATE.
 				With cmdYpopsifioiApotelesmaKlirosiForTaktika(i)
