@@ -10,7 +10,7 @@ Public Class clsApotelesmaInProgress
     Inherits clsApotelesma
 
 
-#Region "1. Privates of 1ST_1"
+#Region "1. Privates"
     Private _AA As Integer = 0
     Private _PosostoPsifon As Double = 0.0
     Private _PosostoPsifonWithCaption As String
@@ -20,10 +20,10 @@ Public Class clsApotelesmaInProgress
     ''' <summary>
     ''' Bar width for a share of 1.0; RectangleWidth scales it linearly.
     ''' </summary>
-    Private Const _CONST_ΜΑΧ_RECTANGLE_WIDTH As Double = 500.0
+    Private Const _CONST_MAX_RECTANGLE_WIDTH As Double = 500.0
 
 
-#Region "2. Properties of 1ST_1"
+#Region "2. Properties"
 
     Public Property AA As Integer
         Get
@@ -66,7 +66,7 @@ Public Class clsApotelesmaInProgress
         Get
             ' Example: a share of 0.25 gives 125. The width stays within 0 to 500 while the share
             ' stays within 0 to 1.
-            Return _CONST_ΜΑΧ_RECTANGLE_WIDTH * PosostoPsifon
+            Return _CONST_MAX_RECTANGLE_WIDTH * PosostoPsifon
         End Get
     End Property
 

@@ -8,7 +8,7 @@ Public Class clsApotelesmaRepeated
     Inherits clsNotifyPropertyChangedBase
     Implements IEditableObject
 
-#Region "1. Privates of 1ST_1"
+#Region "1. Privates"
     ''' <summary>
     ''' All state lives in one structure, so a single assignment copies it by value for the backup.
     ''' The strings are immutable, so later edits cannot reach the copy.
